@@ -290,6 +290,7 @@ Public MustInherit Class Base
 			LinkLoaded
 			TimeOut
 			ThumbLoaded
+			WorkingMinor
 			
 		End Enum
 		

@@ -1,0 +1,114 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Threading
+
+''' <summary>
+''' A small web server on 127.0.0.1 for the tests. It answers plain requests and proxy-style ones
+''' ("GET http://host/path"), so a page of a real host name is served here through
+''' WebRequest.DefaultWebProxy.
+''' </summary>
+Public Class TestWebServer
+    Implements IDisposable
+
+    Public ReadOnly Pages As New Dictionary(Of String, Byte())(StringComparer.OrdinalIgnoreCase)
+    Private ReadOnly moListener As New TcpListener(IPAddress.Loopback, 0)
+
+    Public Sub New()
+        moListener.Start()
+        moListener.BeginAcceptTcpClient(AddressOf Accepted, Nothing)
+    End Sub
+
+    Public ReadOnly Property Root As String
+        Get
+            Return "http://127.0.0.1:" & CType(moListener.LocalEndpoint, IPEndPoint).Port & "/"
+        End Get
+    End Property
+
+    ''' <summary>Makes every request of this process go through this server.</summary>
+    Public Sub UseAsProxy()
+        WebRequest.DefaultWebProxy = New WebProxy(Root)
+    End Sub
+
+    Public Sub Add(ByVal tcPath As String, ByVal tcText As String)
+        Pages(tcPath) = Text.Encoding.UTF8.GetBytes(tcText)
+    End Sub
+
+    Private Sub Accepted(ByVal toResult As IAsyncResult)
+        Dim loClient As TcpClient
+        Try
+            loClient = moListener.EndAcceptTcpClient(toResult)
+            moListener.BeginAcceptTcpClient(AddressOf Accepted, Nothing)
+        Catch ex As ObjectDisposedException
+            Exit Sub
+        End Try
+        Using loStream = loClient.GetStream, loReader As New StreamReader(loStream, Text.Encoding.ASCII, False, 1, True)
+            Dim lcTarget As String = loReader.ReadLine().Split(" "c)(1)
+            Do While loReader.ReadLine() <> ""
+            Loop
+            If lcTarget.StartsWith("http://") Then lcTarget = lcTarget.Substring(lcTarget.IndexOf("/"c, 7))
+            Dim laBody As Byte() = Nothing
+            Dim lcHead As String = If(Pages.TryGetValue(lcTarget, laBody), "200 OK", "404 Not Found")
+            If laBody Is Nothing Then laBody = New Byte() {}
+            Dim laHead As Byte() = Text.Encoding.ASCII.GetBytes("HTTP/1.0 " & lcHead & vbCrLf & "Content-Length: " & laBody.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf)
+            loStream.Write(laHead, 0, laHead.Length)
+            loStream.Write(laBody, 0, laBody.Length)
+        End Using
+        loClient.Close()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        WebRequest.DefaultWebProxy = Nothing
+        moListener.Stop()
+    End Sub
+End Class
+
+''' <summary>
+''' Answers the message boxes that the code under test shows on this thread, so no test waits on
+''' a person: each box's text is kept and the box closed with Answer.
+''' </summary>
+Public Class MessageBoxes
+    Implements IDisposable
+
+    Public ReadOnly Texts As New List(Of String)
+    Public Answer As DialogResult = DialogResult.OK
+    Private WithEvents moTimer As New Windows.Forms.Timer With {.Interval = 100}
+
+    Public Sub New()
+        moTimer.Start()
+    End Sub
+
+    Private Sub moTimer_Tick(sender As Object, e As EventArgs) Handles moTimer.Tick
+        For Each loForm As Form In Application.OpenForms.Cast(Of Form).ToList
+            If loForm.GetType.Name = "MessageBoxForm" Then
+                Texts.Add(loForm.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(loForm))
+                loForm.DialogResult = Answer
+            End If
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        moTimer.Dispose()
+    End Sub
+End Class
+
+Public Module Wait
+    ''' <summary>Pumps this thread's messages until tfDone is true or the time runs out.</summary>
+    Public Function Until(ByVal tfDone As Func(Of Boolean), Optional ByVal tnSeconds As Integer = 20) As Boolean
+        Dim ldEnd As Date = Now.AddSeconds(tnSeconds)
+        Do Until tfDone()
+            If Now > ldEnd Then Return False
+            Application.DoEvents()
+            Thread.Sleep(20)
+        Loop
+        Return True
+    End Function
+
+    Public Function NewLanguage(ParamArray taTexts As String()) As Language
+        Dim loLanguage As New Language(0, "English")
+        For lnIndex As Integer = 0 To taTexts.Length - 1 Step 2
+            loLanguage.Strings.Add(taTexts(lnIndex), taTexts(lnIndex + 1))
+        Next
+        Return loLanguage
+    End Function
+End Module
