@@ -80,7 +80,7 @@ Public Class frmMain
 
                 End If
 
-                loFic.LoadFile(My.Application.CommandLineArgs(0), loCurrentApp, "SETTINGS-FILE-KEY-PLACEHOLDER")
+                loFic.LoadFile(My.Application.CommandLineArgs(0), loCurrentApp, "1A428022-CDE5-471B-B41F-151A7D845887")
 
                 '-- This is where we will also store the setup
                 '-- First we verify we haven't it already done (this can happen if the user closed it incorrectly
@@ -194,7 +194,7 @@ Public Class frmMain
             If llGettingInfo Then
 
                 llGettingInfo = False
-                loFic.LoadFile(lcRemoteFileInfo, loRemoteApp, "SETTINGS-FILE-KEY-PLACEHOLDER")
+                loFic.LoadFile(lcRemoteFileInfo, loRemoteApp, "1A428022-CDE5-471B-B41F-151A7D845887")
 
                 CheckVersion()
 

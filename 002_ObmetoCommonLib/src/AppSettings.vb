@@ -314,7 +314,7 @@ Public Class AppSettings
     ''' <param name="tcFileName">Filename to save</param>
     Public Sub SaveToFile(ByVal tcFileName As String)
         Dim loFile As New Filing
-        loFile.SaveFile(tcFileName, Me, "<SETTINGS-FILE-KEY>")
+        loFile.SaveFile(tcFileName, Me, "1A428022-CDE5-471B-B41F-151A7D845887")
         ' Cleared only after SaveFile returns; if it throws, HasChanges keeps its previous
         ' value.
         mbHasChanges = False

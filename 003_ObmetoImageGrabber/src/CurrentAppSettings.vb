@@ -807,7 +807,7 @@ Imports System.Runtime.Serialization.Formatters.Binary
         Dim lofile As New Filing
         Dim lotemp As New AppSettings("MIG")
         If My.Computer.FileSystem.FileExists(lotemp.FileName) Then
-            lofile.LoadFile(lotemp.FileName, lotemp, "YOUR-SETTINGS-FILE-KEY")
+            lofile.LoadFile(lotemp.FileName, lotemp, "1A428022-CDE5-471B-B41F-151A7D845887")
             SharedClass.SelectedLanguage = lotemp.LanguageList(CInt(mnLanguage)).Clone
         End If
     End Sub
@@ -846,7 +846,7 @@ Imports System.Runtime.Serialization.Formatters.Binary
     ''' </summary>
     Sub SaveToFile(ByVal tcFileName As String)
         Dim lofile As New Filing
-        lofile.SaveFile(tcFileName, Me, "YOUR-SETTINGS-FILE-KEY")
+        lofile.SaveFile(tcFileName, Me, "1A428022-CDE5-471B-B41F-151A7D845887")
         mbHasChanges = False
     End Sub
 

@@ -1828,12 +1828,12 @@ Public Class Job
             ' First choice is a history entry that appears in the name as a whole word, bounded by
             ' whitespace, comma, -, *, + or brackets. Failing that, an entry appearing anywhere in
             ' the name is used.
-            loResult = lcHistoryList.Where(Function(S As String) Regex.Match(mcName, "^" + Regex.Escape(S) + "(?=(\s+|,|-|\*|\+|\[|\]))|(?<=\s*.*(\s+|,|-|\*|\+|\[|\]))" + Regex.Escape(S) + "(?=(\s+|,|-|\*|\+|\[|\]))|(?<=\s*.*(\s+|,|-|\*|\+|\[|\]))" + Regex.Escape(S) + "$|^" + Regex.Escape(S) + "$", RegexOptions.IgnoreCase + RegexOptions.Singleline).Success And Not S = Nothing).AsParallel.ToList
+            loResult = lcHistoryList.Where(Function(S As String) Regex.Match(mcName, "^" + Regex.Escape(S) + "(?=(\s+|,|-|\*|\+|\[|\]))|(?<=\s*.*(\s+|,|-|\*|\+|\[|\]))" + Regex.Escape(S) + "(?=(\s+|,|-|\*|\+|\[|\]))|(?<=\s*.*(\s+|,|-|\*|\+|\[|\]))" + Regex.Escape(S) + "$|^" + Regex.Escape(S) + "$", RegexOptions.IgnoreCase Or RegexOptions.Singleline).Success And Not S = Nothing).AsParallel.ToList
 
             If loResult.Count > 0 Then
                 mcName = SharedClass.NormalizeFullFileName(SharedClass.ReplaceSpecialChars(HttpUtility.UrlDecode(loResult(0))))
             Else
-                loResult = lcHistoryList.Where(Function(S As String) Regex.Match(mcName, Regex.Escape(S), RegexOptions.IgnoreCase + RegexOptions.Singleline).Success And Not S = Nothing).AsParallel.ToList
+                loResult = lcHistoryList.Where(Function(S As String) Regex.Match(mcName, Regex.Escape(S), RegexOptions.IgnoreCase Or RegexOptions.Singleline).Success And Not S = Nothing).AsParallel.ToList
                 If loResult.Count > 0 Then
                     mcName = SharedClass.NormalizeFullFileName(SharedClass.ReplaceSpecialChars(HttpUtility.UrlDecode(loResult(0))))
                 End If

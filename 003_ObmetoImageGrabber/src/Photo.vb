@@ -254,7 +254,7 @@ Imports System.Web
     lnTries = tnTries
     loHttp = New HTTP
     loHttp.Timeout = lnTimeout
-    loHttp.CancelAction = HTTP.HTTP_CancelAction.HTTP_DeletePartial
+    loHttp.CancelAction = HTTP.HTTP_CancelAction.DeleteData
     loHttp.Tries = lnTries
 
     ' lnTimeout is in seconds, and the watchdog interval is twice that in milliseconds, so 15
@@ -489,7 +489,7 @@ Imports System.Web
       mnStatus = PHOTO_STATUS.DownloadingImage
       ' The old client is cancelled and replaced before each attempt, which also rewires the
       ' WithEvents handlers, so only the newest transfer raises DownloadCompleted here.
-      loHttp.Cancel(HTTP.HTTP_CancelAction.HTTP_DeletePartial)
+      loHttp.Cancel(HTTP.HTTP_CancelAction.DeleteData)
       loHttp.Dispose()
       loHttp = Nothing
       loHttp = New HTTP
@@ -622,9 +622,9 @@ Imports System.Web
     ' llCanceled is set only when an HTTP transfer is running, so only then does ImageLoaded
     ' drop late link results. The grabbers and timer are reset, and ImageDownloaded is raised
     ' with False, in every case.
-    If loHttp.Status = HTTP.HTTP_Status.HTTP_Working Then
+    If loHttp.Status = HTTP.HTTP_Status.Working Then
       llCanceled = True
-      loHttp.Cancel(HTTP.HTTP_CancelAction.HTTP_DeletePartial)
+      loHttp.Cancel(HTTP.HTTP_CancelAction.DeleteData)
       loHttp.Dispose()
       loHttp = Nothing
       loHttp = New HTTP

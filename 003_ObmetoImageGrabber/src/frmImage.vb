@@ -8,7 +8,7 @@ Public Class frmImage
 
 #Region " Aero Handling "
 
-    Private RealBackGroundImage As Drawing.Image
+    Private RealBackGroundImage As System.Drawing.Image
     <Description("Is Automatical change AeroBackgound to True when Aero is Enable?"), _
         Category("Aero"), _
         DefaultValue(True)> _
@@ -352,8 +352,8 @@ Public Class frmImage
     Private Sub TM_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TM.Tick
         Dim objFile As New Filing
 
-        ' COMPLETED covers both success and failure, and ErrorOcurred tells them apart.
-        If loHttp.Status = HTTP.HTTP_Status.COMPLETED Then
+        ' Ready (a finished download) covers both success and failure, and ErrorOcurred tells them apart.
+        If loHttp.Status = HTTP.HTTP_Status.Ready Then
             If loHttp.ErrorOcurred IsNot Nothing Then
 
                 ' The timer is stopped before the message box, or its ticks would keep coming

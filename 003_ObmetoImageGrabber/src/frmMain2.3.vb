@@ -4,13 +4,6 @@ Imports System.IO
 Partial Public Class frmMain2
     Inherits System.Windows.Forms.Form
 
-    Private loHandle As WinHandleFile, _
-            llClose As Boolean, _
-            ldLastAction As Date, _
-            lcPictureShow As String, _
-            llBntDown As Boolean
-    Public Property LoadVisible As Boolean
-
     Private Sub UpdateLstAction()
         ldLastAction = Now()
     End Sub

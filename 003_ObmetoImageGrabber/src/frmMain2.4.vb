@@ -740,7 +740,7 @@ Partial Public Class frmMain2
     ''' several cookie strings.
     ''' </summary>
     Private Sub web_DocumentCompleted(ByVal sender As System.Object, ByVal e As System.Windows.Forms.WebBrowserDocumentCompletedEventArgs) Handles web.DocumentCompleted
-        loMain.Properties.Cookies.Add(web.Document.Cookie)
+        loMain.Properties.Cookies.Add(web.Document.Cookie, web.Url)
     End Sub
 #End Region ' Web Cookie
 
