@@ -112,3 +112,46 @@ Public Module Wait
         Return loLanguage
     End Function
 End Module
+
+''' <summary>
+''' The main window as StartUpApp builds it, in a folder of its own with the settings model the
+''' build makes. It is not shown, so Load and its licence check do not run.
+''' </summary>
+Public Class MainWindow
+    Implements IDisposable
+
+    Public ReadOnly Folder As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath, "obmeto-" & Guid.NewGuid.ToString("N"))).FullName
+    Public ReadOnly Form As Obmeto.ImageGrabber.frmMain2
+
+    Public Sub New()
+        IO.Directory.SetCurrentDirectory(Folder)
+        IO.File.Copy(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SettingsModel.msf"), IO.Path.Combine(Folder, "SettingsModel.msf"))
+        ' The update check is marked as done, so building Main starts no updater.
+        Dim loProperties As New Obmeto.ImageGrabber.CurrentAppSettings With {.LastUpdateCheck = Now, .DefaultDestinationFolder = Folder}
+        loProperties.Save()
+        Form = New Obmeto.ImageGrabber.frmMain2
+    End Sub
+
+    Public ReadOnly Property Main As Obmeto.ImageGrabber.Main
+        Get
+            Return Member("loMain")
+        End Get
+    End Property
+
+    Public ReadOnly Property Jobs As Obmeto.ImageGrabber.JobList(Of Obmeto.ImageGrabber.Job)
+        Get
+            Return Main.Jobs
+        End Get
+    End Property
+
+    ''' <summary>A private member of the window, read or called.</summary>
+    Public Function Member(ByVal tcName As String, ParamArray taArgs As Object()) As Object
+        Return GetType(Obmeto.ImageGrabber.frmMain2).InvokeMember(tcName, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.GetProperty Or Reflection.BindingFlags.GetField Or Reflection.BindingFlags.InvokeMethod, Nothing, Form, taArgs)
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Form.NFCB.Visible = False
+        Jobs.Clear()
+        Form.Dispose()
+    End Sub
+End Class
