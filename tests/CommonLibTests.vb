@@ -14,7 +14,7 @@ Public Class CommonLibTests
         Assert.True(loFiling.LoadFile(lcFile, loLoaded, "right"))
         Assert.Equal("Hello", CType(loLoaded, Language).GetValue("HELLO"))
 
-        Using loBoxes As New MessageBoxes
+        Using loBoxes As New Dialogs
             Assert.False(loFiling.LoadFile(lcFile, loLoaded, "wrong"))
             Assert.Single(loBoxes.Texts)
         End Using

@@ -2,8 +2,8 @@ Imports Obmeto.ImageGrabber
 
 Public Class ImageGrabberTests
     Friend Const Gallery As String = "<html><head><title>Holiday photos</title></head><body>" &
-        "<a href=""/pics/beach.jpg""><img src=""/thumbs/beach.jpg""></a>" &
-        "<a href=""/pics/hills.jpg""><img src=""/thumbs/hills.jpg""></a></body></html>"
+        "<a href=""/view/beach.jpg""><img src=""/thumbs/beach.jpg""></a>" &
+        "<a href=""/view/hills.jpg""><img src=""/thumbs/hills.jpg""></a></body></html>"
 
     <Fact>
     Public Sub AddedLink_LoadsItsPage_AndListsItsImages()
@@ -15,7 +15,7 @@ Public Class ImageGrabberTests
             Dim loJob As Job = loWindow.Jobs.Single
             Assert.Equal(loJob.Key, loWindow.Form.treLinks.SelectedNode.Name)
             Assert.True(Until(Function() loJob.Status = Job.MIG_Status.Ready))
-            Assert.Equal({loServer.Root & "pics/beach.jpg", loServer.Root & "pics/hills.jpg"}, loJob.PhotoList.Select(Function(P) P.Link))
+            Assert.Equal({loServer.Root & "view/beach.jpg", loServer.Root & "view/hills.jpg"}, loJob.PhotoList.Select(Function(P) P.Link))
             Assert.Equal("Holiday photos", loJob.JobName)
         End Using
     End Sub

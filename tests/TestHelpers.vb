@@ -3,6 +3,8 @@ Imports System.Net
 Imports System.Net.Sockets
 Imports System.Threading
 
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' A small web server on 127.0.0.1 for the tests. It answers plain requests and proxy-style ones
 ''' ("GET http://host/path"), so a page of a real host name is served here through
@@ -63,15 +65,67 @@ Public Class TestWebServer
     End Sub
 End Class
 
+''' <summary>A mail sink on 127.0.0.1:2525, where the programs' .config files send mail.</summary>
+Public Class TestMailSink
+    Implements IDisposable
+
+    Public ReadOnly Messages As New List(Of String)
+    Private ReadOnly moListener As New TcpListener(IPAddress.Loopback, 2525)
+
+    Public Sub New()
+        moListener.Start()
+        moListener.BeginAcceptTcpClient(AddressOf Accepted, Nothing)
+    End Sub
+
+    Private Sub Accepted(ByVal toResult As IAsyncResult)
+        Dim loClient As TcpClient
+        Try
+            loClient = moListener.EndAcceptTcpClient(toResult)
+            moListener.BeginAcceptTcpClient(AddressOf Accepted, Nothing)
+        Catch ex As ObjectDisposedException
+            Exit Sub
+        End Try
+        Using loStream = loClient.GetStream, loReader As New StreamReader(loStream), loWriter As New StreamWriter(loStream) With {.AutoFlush = True, .NewLine = vbCrLf}
+            loWriter.WriteLine("220 sink")
+            Do
+                Dim lcLine As String = loReader.ReadLine()
+                If lcLine Is Nothing OrElse lcLine.StartsWith("QUIT", StringComparison.OrdinalIgnoreCase) Then Exit Do
+                If lcLine.StartsWith("DATA", StringComparison.OrdinalIgnoreCase) Then
+                    loWriter.WriteLine("354 go on")
+                    Dim loMessage As New Text.StringBuilder
+                    Do
+                        lcLine = loReader.ReadLine()
+                        If lcLine = "." Then Exit Do
+                        loMessage.AppendLine(lcLine)
+                    Loop
+                    SyncLock Messages
+                        Messages.Add(loMessage.ToString)
+                    End SyncLock
+                End If
+                loWriter.WriteLine("250 ok")
+            Loop
+            loWriter.WriteLine("221 bye")
+        End Using
+        loClient.Close()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        moListener.Stop()
+    End Sub
+End Class
+
 ''' <summary>
-''' Answers the message boxes that the code under test shows on this thread, so no test waits on
-''' a person: each box's text is kept and the box closed with Answer.
+''' Answers the dialogs that the code under test shows on this thread, so no test waits on a
+''' person: each message box's text is kept and the box closed with Answer; any other modal dialog
+''' goes to OnDialog, once.
 ''' </summary>
-Public Class MessageBoxes
+Public Class Dialogs
     Implements IDisposable
 
     Public ReadOnly Texts As New List(Of String)
     Public Answer As DialogResult = DialogResult.OK
+    Public OnDialog As Action(Of Form)
+    Private ReadOnly moAnswered As New HashSet(Of Form)
     Private WithEvents moTimer As New Windows.Forms.Timer With {.Interval = 100}
 
     Public Sub New()
@@ -83,9 +137,16 @@ Public Class MessageBoxes
             If loForm.GetType.Name = "MessageBoxForm" Then
                 Texts.Add(loForm.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(loForm))
                 loForm.DialogResult = Answer
+            ElseIf loForm.Modal AndAlso loForm.Visible AndAlso OnDialog IsNot Nothing AndAlso moAnswered.Add(loForm) Then
+                ' Posted, so that the timer keeps ticking while the answer opens message boxes.
+                loForm.BeginInvoke(OnDialog, loForm)
             End If
         Next
     End Sub
+
+    Public Shared Function Find(ByVal toForm As Form, ByVal tcName As String) As Control
+        Return toForm.Controls.Find(tcName, True).Single
+    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
         moTimer.Dispose()

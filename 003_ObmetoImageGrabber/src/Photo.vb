@@ -674,11 +674,10 @@ Imports System.Web
 
     Try
       ' The Bitmap keeps the file open until disposed, so it is disposed at once to leave the
-      ' file free for the ImageDownloaded handler.
-      Dim loBmp = New Bitmap(tcPath)
-
-      loBmp.Dispose()
-      loBmp = Nothing
+      ' file free for the ImageDownloaded handler. It reads through a FileStream, which opens the
+      ' path as every other file access does.
+      Using loFile As New IO.FileStream(tcPath, IO.FileMode.Open, IO.FileAccess.Read), loBmp As New Bitmap(loFile)
+      End Using
     Catch lo As Exception
       llRet = False
       My.Computer.FileSystem.DeleteFile(tcPath)

@@ -84,7 +84,7 @@ Public Class StartUpApp
             Application.Run(frm)
 
             'cleaning the notifyicon
-            frmMain2.NFCB.Visible = False
+            frm.NFCB.Visible = False
             ' Kill skips normal shutdown, so the tray icon has to be hidden before this call or it
             ' lingers.
             KillMe()

@@ -52,7 +52,7 @@ Partial Public Class frmMain2
                     End If
                 End If
 
-                If loMain.Jobs.GetDownloading().Count > 0 And llCanClose = False Then
+                If loMain.Jobs.GetLoadingJobs().Count > 0 And llCanClose = False Then
                     If ObmetoMsgBox(String.Format(GetStringValue("some_load_cl"), vbCrLf), MessageBoxType.YesNo, GetStringValue("close")) = Windows.Forms.DialogResult.No Then
                         e.Cancel = True
                         Return
@@ -110,13 +110,7 @@ Partial Public Class frmMain2
         ' lcPictureShow is empty unless FormatStat has set it before this line.
         Me.Text = loMain.Settings.LongName + " " + loMain.Settings.GetLatestVersion() + lcPictureShow
 
-        SetText(Me)
-
-        SetText_ContextMenus(Me.ctxGrd)
-        SetText_ContextMenus(Me.ctxTre)
-        SetText_ContextMenus(Me.ctxTray)
-
-        sbtnUpdate.Text = GetStringValue("chk_updt")
+        ApplySettings()
 
         lblStatus1.Text = GetStringValue("ready")
 
@@ -136,6 +130,28 @@ Partial Public Class frmMain2
         Me.picShot.Image = Global.Obmeto.ImageGrabber.My.Resources.Resources.Top38
         SetCountersLabel()
 
+        btnExit.Visible = True
+
+
+        Me.Visible = LoadVisible
+
+        LockAll(True)
+
+    End Sub
+
+    ''' <summary>
+    ''' Applies what comes from the settings: texts in the selected language, the clipboard monitor
+    ''' and the auto-download label. Load runs it, and so does the settings dialog's OK.
+    ''' </summary>
+    Private Sub ApplySettings()
+        SetText(Me)
+
+        SetText_ContextMenus(Me.ctxGrd)
+        SetText_ContextMenus(Me.ctxTre)
+        SetText_ContextMenus(Me.ctxTray)
+
+        sbtnUpdate.Text = GetStringValue("chk_updt")
+
         sbtnCB.Enabled = loMain.Properties.MonitorClipboard
 
         If sbtnCB.Enabled Then
@@ -150,11 +166,6 @@ Partial Public Class frmMain2
 
         RunCBMonitor(True)
 
-        btnExit.Visible = True
-
-
-        Me.Visible = LoadVisible
-
         If loMain.Properties.AutoDownload > 0 Then
             lblAutoDown.ToolTipText = GetStringValue("auto_down_on")
             lblAutoDown.Enabled = True
@@ -162,9 +173,6 @@ Partial Public Class frmMain2
             lblAutoDown.ToolTipText = GetStringValue("auto_down_off")
             lblAutoDown.Enabled = False
         End If
-
-        LockAll(True)
-
     End Sub
 
     Private Sub StatsUpdate()

@@ -48,7 +48,7 @@ Partial Public Class frmMain2
         UpdateLstAction()
         If treLinks.SelectedNode.Name = tcKey Then
             If loMain.Jobs.Exists(treLinks.SelectedNode.Name) Then
-                If loMain.Jobs(treLinks.SelectedNode.Name).PhotoList.Count >= tnIndex And tnIndex >= 0 Then
+                If loMain.Jobs(treLinks.SelectedNode.Name).PhotoList.Count > tnIndex And tnIndex >= 0 Then
                     If loMain.Jobs(treLinks.SelectedNode.Name).PhotoList(tnIndex).Thumb IsNot Nothing Then
                         imlLst.Images.Add(tnIndex, loMain.Jobs(treLinks.SelectedNode.Name).PhotoList(tnIndex).Thumb)
                         lstImages.Items(tnIndex).ImageKey = tnIndex
@@ -807,5 +807,194 @@ Partial Public Class frmMain2
 
 
 #End Region ' ToolBar
+
+#Region " Job Handlers "
+
+    ''' <summary>
+    ''' The node shows the job's title and whether its page loaded. The next waiting job starts
+    ''' loading, and the loaded one downloads when the settings or the links dialog ask it.
+    ''' </summary>
+    Private Sub loMain_MainPageLoaded(ByVal tcKey As String, ByVal tcTitle As String, ByVal tbSuccess As Boolean) Handles loMain.MainPageLoaded
+        UpdateLstAction()
+        Dim loNode As TreeNode = treLinks.Nodes(tcKey)
+        If loNode Is Nothing Then Exit Sub
+        Dim loJob As Job = loMain.Jobs(tcKey)
+
+        loNode.Text = loJob.JobName
+        loNode.ImageKey = IIf(tbSuccess, "arrow_right_green.png", "warning.png")
+        loNode.SelectedImageKey = loNode.ImageKey
+        If treLinks.SelectedNode Is loNode Then treLinks_AfterSelect(treLinks, Nothing)
+
+        GoLink()
+
+        If tbSuccess And loJob.PhotoList.Count > 0 And (loMain.Properties.StartDownloading Or lbStartDownloading) Then
+            If loMain.Jobs.GetDownloading.Count = 0 Then
+                llDownloading = True
+                loJob.DownloadAllImages(loMain.Properties.DowanloadTIFF)
+            Else
+                loJob.PutToWait()
+                loJob.PhotoList.PutToWait()
+            End If
+            GetStatus()
+        End If
+        SetCountersLabel()
+    End Sub
+
+    ''' <summary>
+    ''' A downloaded photo leaves the job and its row, so a job with no photos left is finished.
+    ''' </summary>
+    Private Sub loMain_ImageDownloaded(ByVal tnIndex As Integer, ByVal tcKey As String, ByVal tbSuccess As Boolean) Handles loMain.ImageDownloaded
+        UpdateLstAction()
+        If Not loMain.Jobs.Exists(tcKey) Then Exit Sub
+        Dim llSelected As Boolean = treLinks.SelectedNode IsNot Nothing AndAlso treLinks.SelectedNode.Name = tcKey
+
+        If tbSuccess Then
+            loMain.Jobs(tcKey).PhotoList.RemoveAt(tnIndex)
+            If llSelected And tnIndex < lstImages.Items.Count Then lstImages.Items.RemoveAt(tnIndex)
+        End If
+        If llSelected Then GetStatus()
+        SetCountersLabel()
+    End Sub
+
+    Private Sub loMain_ImageDownloadStatus(ByVal tnIndex As Integer, ByVal tcKey As String, ByVal tcDescription As String) Handles loMain.ImageDownloadStatus
+        If treLinks.SelectedNode IsNot Nothing AndAlso treLinks.SelectedNode.Name = tcKey AndAlso tnIndex < lstImages.Items.Count Then
+            lstImages.Items(tnIndex).SubItems(1).Text = tcDescription
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' A job has ended its download: the properties are saved and the next job starts, the next
+    ''' node during Download all, else the next job waiting to download.
+    ''' </summary>
+    Private Sub loMain_JobDownloaded(ByVal tcKey As String) Handles loMain.JobDownloaded, loMain.JobCanceled
+        llDownloading = loMain.Jobs.GetDownloading.Count > 0
+        GetStatus()
+        SetCountersLabel()
+        loMain.Properties.Save()
+
+        Dim loNext As Job = Nothing
+        If lbDownloadAll Then
+            Dim loNode As TreeNode = treLinks.Nodes(tcKey)
+            If loNode IsNot Nothing AndAlso loNode.NextNode IsNot Nothing Then
+                treLinks.SelectedNode = loNode.NextNode
+                loNext = loMain.Jobs(loNode.NextNode.Name)
+            Else
+                lbDownloadAll = False
+            End If
+        ElseIf Not llDownloading Then
+            loNext = loMain.Jobs.NextToDownload
+        End If
+
+        If loNext IsNot Nothing Then
+            llDownloading = True
+            loNext.DownloadAllImages(loMain.Properties.DowanloadTIFF)
+            GetStatus()
+        End If
+    End Sub
+
+    ''' <summary>The screenshot comes from the page's own thread.</summary>
+    Private Sub loMain_ScreenshotLoaded(ByVal tcKey As String) Handles loMain.ScreenshotLoaded
+        If InvokeRequired Then
+            BeginInvoke(New Action(Of String)(AddressOf loMain_ScreenshotLoaded), tcKey)
+        ElseIf treLinks.SelectedNode IsNot Nothing AndAlso treLinks.SelectedNode.Name = tcKey Then
+            picShot.Image = loMain.Jobs(tcKey).ScreenShot
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Shows the selected job. The check boxes are filled without their handlers, which would
+    ''' write the panel back into the job.
+    ''' </summary>
+    Private Sub treLinks_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles treLinks.AfterSelect
+        If treLinks.SelectedNode Is Nothing OrElse Not loMain.Jobs.Exists(treLinks.SelectedNode.Name) Then Exit Sub
+        Dim loJob As Job = loMain.Jobs(treLinks.SelectedNode.Name)
+
+        RemoveHandler chkTag.CheckedChanged, AddressOf chkTag_CheckedChanged
+        RemoveHandler chkNames.CheckedChanged, AddressOf chkNames_CheckedChanged
+        txtTitle.Text = loJob.JobName
+        lblTopTilte.Text = loJob.JobName
+        lnkPage.Text = loJob.MainPage
+        picShot.Image = loJob.ScreenShot
+        txtDestination.Text = loJob.Destination
+        txtTag.Text = loJob.Tag
+        chkTag.Checked = loJob.AutoTag
+        txtName.Text = loJob.NewName
+        chkNames.Checked = loJob.Rename
+        AddHandler chkTag.CheckedChanged, AddressOf chkTag_CheckedChanged
+        AddHandler chkNames.CheckedChanged, AddressOf chkNames_CheckedChanged
+        SetGroupingFromJob()
+
+        Clear()
+        For lnI As Integer = 0 To loJob.PhotoList.Count - 1
+            AddListItem(loJob.PhotoList(lnI), lnI)
+            loMain_ThumbLoaded(lnI, loJob.Key)
+        Next
+        GetStatus()
+    End Sub
+
+#End Region ' Job Handlers
+
+#Region " Window Handlers "
+
+    Private Sub btnAddFromClipBoard_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAddFromClipBoard.Click
+        LinksFromCB()
+    End Sub
+
+    ''' <summary>
+    ''' Each link of the list dialog becomes a job that takes the dialog's exploratory choice and
+    ''' its common name.
+    ''' </summary>
+    Private Sub btnAddLinks_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAddLinks.Click
+        UpdateLstAction()
+        Using loLinks As New frmLinks
+            For Each lcLink As String In loLinks.GetLinks(Me, loMain.Properties.StartDownloading, loMain.Properties.DoExploratory, loMain.Properties.GetHistoryList())
+                If AddLink(lcLink.Trim) Then
+                    loMain.Jobs.Last.DoExploratory = loLinks.DoExploratory
+                    If loLinks.SameName <> Nothing Then loMain.Jobs.Last.JobName = loLinks.SameName
+                End If
+            Next
+            lbStartDownloading = loLinks.StartDownloading
+        End Using
+        SharedClass.ObmetoParentForm = Me
+        GoLink()
+    End Sub
+
+    Private Sub btnRemoveLink_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnRemoveLink.Click
+        DeleteJob()
+    End Sub
+
+    Private Sub btnRemoveAll_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnRemoveAll.Click
+        UpdateLstAction()
+        If SharedClass.ObmetoMsgBox(SharedClass.GetStringValue("rem_all_q"), SharedClass.MessageBoxType.YesNo) = Windows.Forms.DialogResult.Yes Then
+            RemoveAllQuiet()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The settings dialog edits a copy of the properties; OK keeps and saves it.
+    ''' </summary>
+    Private Sub btnSettings_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSettings.Click
+        UpdateLstAction()
+        Using loSettings As New frmSettings(loMain.Properties.Clone)
+            If loSettings.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+                loMain.Properties = loSettings.Properties
+                loMain.Properties.Save()
+            End If
+        End Using
+        SharedClass.ObmetoParentForm = Me
+        ' The language of the kept properties, since the dialog's copy sets it while it is edited.
+        loMain.Properties.SetLanguage()
+        ApplySettings()
+    End Sub
+
+    Private Sub mnuViewImage_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuViewImage.Click
+        tsbViewImg_Click(sender, e)
+    End Sub
+
+    Private Sub tabWeb_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles tabWeb.Enter
+        If treLinks.SelectedNode IsNot Nothing Then web.Navigate(loMain.Jobs(treLinks.SelectedNode.Name).MainPage)
+    End Sub
+
+#End Region ' Window Handlers
 
 End Class

@@ -396,11 +396,22 @@ Partial Public Class frmMain2
   End Sub
 
   Private Sub ctxReloadIE_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ctxReloadIE.Click
+    ReloadPage(True)
+  End Sub
+
+  Private Sub ctxReloadLnk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ctxReloadLnk.Click
+    ReloadPage(False)
+  End Sub
+
+  ''' <summary>
+  ''' Loads the selected job's page again, through the browser when tlThroughIE is set.
+  ''' </summary>
+  Private Sub ReloadPage(ByVal tlThroughIE As Boolean)
     UpdateLstAction()
     If Not (treLinks.SelectedNode Is Nothing) Then
       Clear()
       loMain.Jobs(treLinks.SelectedNode.Name).PhotoList.Clear()
-      loMain.Jobs(treLinks.SelectedNode.Name).LoadThroughIE = True
+      loMain.Jobs(treLinks.SelectedNode.Name).LoadThroughIE = tlThroughIE
       ' Only one job loads its main page at a time. If any job is loading, this one is put to wait
       ' instead.
       If loMain.Jobs.GetLoadingJobs.Count = 0 Then
@@ -415,6 +426,10 @@ Partial Public Class frmMain2
   Private Sub ctxReloadIE_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles ctxReloadIE.Paint
     ' The enabled state is checked again on every paint, following the tree selection.
     ctxReloadIE.Enabled = Not treLinks.SelectedNode Is Nothing
+  End Sub
+
+  Private Sub ctxReloadLnk_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles ctxReloadLnk.Paint
+    ctxReloadLnk.Enabled = Not treLinks.SelectedNode Is Nothing
   End Sub
 
   Private Sub txtTitle_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtTitle.TextChanged

@@ -1,0 +1,153 @@
+Imports System.IO
+Imports Obmeto.ImageGrabber
+
+''' <summary>The main window's jobs, through its own buttons and handlers, against local pages.</summary>
+Public Class MainWindowTests
+
+    Private Shared Function Serve(ByVal toServer As TestWebServer) As String
+        toServer.Add("/gallery.html", ImageGrabberTests.Gallery)
+        toServer.Add("/empty.html", "<html><head><title>Nothing here</title></head><body></body></html>")
+        For Each lcName As String In {"beach", "hills"}
+            toServer.Add("/view/" & lcName & ".jpg", "<html><body><img src=""/logo.gif"" alt=""pics/" & lcName & ".jpg""></body></html>")
+            Using loImage As New Bitmap(4, 4), loStream As New MemoryStream
+                loImage.Save(loStream, Imaging.ImageFormat.Jpeg)
+                toServer.Pages("/pics/" & lcName & ".jpg") = loStream.ToArray
+            End Using
+        Next
+        Return toServer.Root
+    End Function
+
+    Private Shared Function Loaded(ByVal toWindow As MainWindow, ByVal tnCount As Integer) As Boolean
+        Return Until(Function() toWindow.Jobs.Count = tnCount AndAlso toWindow.Jobs.All(Function(J) J.Status = Job.MIG_Status.Ready))
+    End Function
+
+    <Fact>
+    Public Sub ListDialog_AddsItsLinksWithTheirCommonName()
+        Using loServer As New TestWebServer, loWindow As New MainWindow, loDialogs As New Dialogs
+            Dim lcRoot As String = Serve(loServer)
+            My.Computer.Clipboard.SetText(lcRoot & "gallery.html" & vbCrLf & "not a link" & vbCrLf & lcRoot & "empty.html")
+            loDialogs.OnDialog = Sub(F)
+                                     Dialogs.Find(F, "txtSameName").Text = "Trip"
+                                     CType(Dialogs.Find(F, "btnAdd"), Button).PerformClick()
+                                 End Sub
+            loWindow.Form.btnAddLinks.PerformClick()
+
+            Assert.True(Loaded(loWindow, 2))
+            Assert.Equal({"Trip", "Trip"}, loWindow.Jobs.Select(Function(J) J.JobName))
+            Assert.Equal(2, loWindow.Jobs.First.PhotoList.Count)
+            Assert.Equal("Trip", loWindow.Form.treLinks.Nodes(0).Text)
+            Assert.Equal(2, loWindow.Form.lstImages.Items.Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ClipboardButton_AddsEachLinkOnce()
+        Using loServer As New TestWebServer, loWindow As New MainWindow
+            Dim lcRoot As String = Serve(loServer)
+            My.Computer.Clipboard.SetText(lcRoot & "gallery.html" & vbLf & lcRoot & "gallery.html" & vbLf & lcRoot & "empty.html")
+            loWindow.Form.btnAddFromClipBoard.PerformClick()
+
+            Assert.True(Loaded(loWindow, 2))
+            Assert.Equal({"Holiday photos", "Nothing here"}, loWindow.Form.treLinks.Nodes.Cast(Of TreeNode).Select(Function(N) N.Text))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Download_SavesEachImageUnderDestinationJobNameAndGroup_AndEmptiesTheJob()
+        Using loServer As New TestWebServer, loWindow As New MainWindow
+            loWindow.Form.txtLink.Text = Serve(loServer) & "gallery.html"
+            loWindow.Form.btnAddLink.PerformClick()
+            Assert.True(Loaded(loWindow, 1))
+            loWindow.Form.rdbGroupByYear.Checked = True
+            Dim loJob As Job = loWindow.Jobs.Single
+
+            loJob.DownloadAllImages(False)
+            Assert.True(Until(Function() loJob.PhotoList.Count = 0 And loJob.Status = Job.MIG_Status.Ready))
+
+            Dim lcGroup As String = Path.Combine(loWindow.Folder, "Holiday photos", Now.Year.ToString)
+            Assert.Equal(loServer.Pages("/pics/beach.jpg"), File.ReadAllBytes(Path.Combine(lcGroup, "beach.jpg")))
+            Assert.Equal(loServer.Pages("/pics/hills.jpg"), File.ReadAllBytes(Path.Combine(lcGroup, "hills.jpg")))
+            Assert.Equal(0, loWindow.Form.lstImages.Items.Count)
+            Assert.Equal("D", loWindow.Form.btnDownloadPics.Tag)
+            Assert.Equal(2L, loWindow.Main.Properties.Stats.ImagesDownloaded)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RemoveLinkFinishedAndAll()
+        Using loServer As New TestWebServer, loWindow As New MainWindow, loDialogs As New Dialogs With {.Answer = DialogResult.Yes}
+            Dim lcRoot As String = Serve(loServer)
+            loServer.Add("/other.html", ImageGrabberTests.Gallery.Replace("Holiday", "Other"))
+            My.Computer.Clipboard.SetText(String.Join(vbLf, lcRoot & "gallery.html", lcRoot & "empty.html", lcRoot & "other.html"))
+            loWindow.Form.btnAddFromClipBoard.PerformClick()
+            Assert.True(Loaded(loWindow, 3))
+
+            loWindow.Form.btnRemoveLink.PerformClick()
+            Assert.Equal({"Nothing here", "Other photos"}, loWindow.Jobs.Select(Function(J) J.JobName))
+            Assert.Equal("Nothing here", loWindow.Form.treLinks.SelectedNode.Text)
+
+            loWindow.Form.btnRemFin.PerformClick()
+            Assert.Equal({"Other photos"}, loWindow.Jobs.Select(Function(J) J.JobName))
+            Assert.Equal(1, loWindow.Form.treLinks.Nodes.Count)
+
+            loWindow.Form.btnRemoveAll.PerformClick()
+            Assert.Single(loDialogs.Texts)
+            Assert.Empty(loWindow.Jobs)
+            Assert.Equal(0, loWindow.Form.treLinks.Nodes.Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Reload_LoadsThePageAgain()
+        Using loServer As New TestWebServer, loWindow As New MainWindow
+            loWindow.Form.txtLink.Text = Serve(loServer) & "gallery.html"
+            loWindow.Form.btnAddLink.PerformClick()
+            Assert.True(Loaded(loWindow, 1))
+            loServer.Add("/gallery.html", "<html><body><a href=""/view/sea.jpg""><img src=""/thumbs/sea.jpg""></a></body></html>")
+
+            loWindow.Form.ctxReloadLnk.PerformClick()
+            Assert.True(Until(Function() loWindow.Jobs.Single.Status = Job.MIG_Status.Ready And loWindow.Form.lstImages.Items.Count = 1))
+            Assert.Equal(loServer.Root & "view/sea.jpg", loWindow.Jobs.Single.PhotoList(0).Link)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SettingsDialog_OkSavesAChangedValue_CancelDropsIt()
+        Using loWindow As New MainWindow, loDialogs As New Dialogs
+            loDialogs.OnDialog = Sub(F)
+                                     CType(F.Controls.OfType(Of PropertyGrid).Single.SelectedObject, CurrentAppSettings).Timeout = 40
+                                     F.DialogResult = DialogResult.OK
+                                 End Sub
+            loWindow.Form.btnSettings.PerformClick()
+            Assert.Equal(40, loWindow.Main.Properties.Timeout)
+            Dim loSaved As Object = Nothing
+            Assert.True(New Obmeto.CommonLib.Filing().LoadFile(loWindow.Main.Properties.FileName, loSaved, "1A428022-CDE5-471B-B41F-151A7D845887"))
+            Assert.Equal(40, CType(loSaved, CurrentAppSettings).Timeout)
+
+            loDialogs.OnDialog = Sub(F)
+                                     CType(F.Controls.OfType(Of PropertyGrid).Single.SelectedObject, CurrentAppSettings).Timeout = 50
+                                     F.DialogResult = DialogResult.Cancel
+                                 End Sub
+            loWindow.Form.btnSettings.PerformClick()
+            Assert.Equal(40, loWindow.Main.Properties.Timeout)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Feedback_ReachesTheMailSink()
+        Using loSink As New TestMailSink, loWindow As New MainWindow, loDialogs As New Dialogs
+            loDialogs.OnDialog = Sub(F)
+                                     Dialogs.Find(F, "txtFeedback").Text = "Works well"
+                                     Dialogs.Find(F, "txtFrom").Text = "user@example.org"
+                                     CType(Dialogs.Find(F, "btnSend"), Button).PerformClick()
+                                 End Sub
+            loWindow.Form.btnUpdates.PerformClick()
+
+            Assert.Equal("Thank you for your feedback!", loDialogs.Texts.Single)
+            Dim lcMail As String = loSink.Messages.Single
+            Assert.Contains("Works well", lcMail)
+            Assert.Contains("user@example.org", lcMail)
+            Assert.Contains("support@northwindlabs.example", lcMail)
+        End Using
+    End Sub
+End Class
