@@ -125,6 +125,7 @@ Public Class Dialogs
     Public ReadOnly Texts As New List(Of String)
     Public Answer As DialogResult = DialogResult.OK
     Public OnDialog As Action(Of Form)
+    Public Echo As Boolean
     Private ReadOnly moAnswered As New HashSet(Of Form)
     Private WithEvents moTimer As New Windows.Forms.Timer With {.Interval = 100}
 
@@ -136,6 +137,7 @@ Public Class Dialogs
         For Each loForm As Form In Application.OpenForms.Cast(Of Form).ToList
             If loForm.GetType.Name = "MessageBoxForm" Then
                 Texts.Add(loForm.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(loForm))
+                If Echo Then Console.WriteLine(Texts.Last)
                 loForm.DialogResult = Answer
             ElseIf loForm.Modal AndAlso loForm.Visible AndAlso OnDialog IsNot Nothing AndAlso moAnswered.Add(loForm) Then
                 ' Posted, so that the timer keeps ticking while the answer opens message boxes.
