@@ -113,4 +113,17 @@ Public Class CommonLibTests
             Assert.False(Crypt2.DecryptString())
         Next
     End Sub
+
+    <Fact>
+    Public Sub SharedClass_TextAndMailRules()
+        Assert.Equal("&lt; <b> ""x"" 'y'", SharedClass.ReplaceSpecialChars("&amp;lt; &lt;b&gt; &quot;x&quot; &apos;y&apos;"))
+        Assert.Null(SharedClass.ReplaceSpecialChars(Nothing))
+        Assert.Equal("a_b_c_d_", SharedClass.NormalizeFullFileName("a/b:c\d?"))
+        Assert.Equal("", SharedClass.NormalizeFullFileName(Nothing))
+        Assert.True(SharedClass.ValidateEmail("user@example.org"))
+        Assert.False(SharedClass.ValidateEmail("user@example"))
+        Assert.False(SharedClass.ValidateEmail(Nothing))
+        ' No mail server listens: the failure is answered with False, not thrown.
+        Assert.False(SharedClass.SendEmail("subject", "body", "user@example.org"))
+    End Sub
 End Class

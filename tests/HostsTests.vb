@@ -17,4 +17,12 @@ Public Class HostsTests
             Assert.Equal(loServer.Root & "pics/big_photo.jpg", loOthers.GrabLink(loServer.Root & "view/7", 10, False))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub GrabLink_OfAMissingPage_GivesNothingAndItsError()
+        Using loServer As New TestWebServer, loOthers As New Others
+            Assert.Null(loOthers.GrabLink(loServer.Root & "gone/1", 10, False))
+            Assert.Contains("404", loOthers.Error)
+        End Using
+    End Sub
 End Class

@@ -19,4 +19,11 @@ Public Class ImageGrabberTests
             Assert.Equal("Holiday photos", loJob.JobName)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub LicenceCheck_FailsClosed()
+        Using loWindow As New MainWindow
+            Assert.False(loWindow.Member("FormatStat"))
+        End Using
+    End Sub
 End Class

@@ -60,13 +60,15 @@ Public Class MainWindowTests
             Assert.True(Loaded(loWindow, 1))
             loWindow.Form.rdbGroupByYear.Checked = True
             Dim loJob As Job = loWindow.Jobs.Single
+            Dim lcGroup As String = Path.Combine(loWindow.Folder, "Holiday photos", Now.Year.ToString)
+            ' A name already taken gets a number.
+            File.WriteAllText(Path.Combine(Directory.CreateDirectory(lcGroup).FullName, "hills.jpg"), "older")
 
             loJob.DownloadAllImages(False)
             Assert.True(Until(Function() loJob.PhotoList.Count = 0 And loJob.Status = Job.MIG_Status.Ready))
 
-            Dim lcGroup As String = Path.Combine(loWindow.Folder, "Holiday photos", Now.Year.ToString)
             Assert.Equal(loServer.Pages("/pics/beach.jpg"), File.ReadAllBytes(Path.Combine(lcGroup, "beach.jpg")))
-            Assert.Equal(loServer.Pages("/pics/hills.jpg"), File.ReadAllBytes(Path.Combine(lcGroup, "hills.jpg")))
+            Assert.Equal(loServer.Pages("/pics/hills.jpg"), File.ReadAllBytes(Path.Combine(lcGroup, "hills_1.jpg")))
             Assert.Equal(0, loWindow.Form.lstImages.Items.Count)
             Assert.Equal("D", loWindow.Form.btnDownloadPics.Tag)
             Assert.Equal(2L, loWindow.Main.Properties.Stats.ImagesDownloaded)
