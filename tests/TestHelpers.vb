@@ -5,20 +5,51 @@ Imports System.Threading
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
+''' <summary>A server on 127.0.0.1 that answers each connection with Serve, one thread a client.</summary>
+Public MustInherit Class TestServer
+    Implements IDisposable
+
+    Protected ReadOnly moListener As TcpListener
+
+    Protected Sub New(ByVal tnPort As Integer)
+        moListener = New TcpListener(IPAddress.Loopback, tnPort)
+        moListener.Start()
+        moListener.BeginAcceptTcpClient(AddressOf Accepted, Nothing)
+    End Sub
+
+    Protected MustOverride Sub Serve(ByVal toStream As NetworkStream)
+
+    Private Sub Accepted(ByVal toResult As IAsyncResult)
+        Dim loClient As TcpClient
+        Try
+            loClient = moListener.EndAcceptTcpClient(toResult)
+            moListener.BeginAcceptTcpClient(AddressOf Accepted, Nothing)
+        Catch ex As ObjectDisposedException
+            Exit Sub
+        End Try
+        Using loStream = loClient.GetStream
+            Serve(loStream)
+        End Using
+        loClient.Close()
+    End Sub
+
+    Public Overridable Sub Dispose() Implements IDisposable.Dispose
+        moListener.Stop()
+    End Sub
+End Class
+
 ''' <summary>
 ''' A small web server on 127.0.0.1 for the tests. It answers plain requests and proxy-style ones
 ''' ("GET http://host/path"), so a page of a real host name is served here through
 ''' WebRequest.DefaultWebProxy.
 ''' </summary>
 Public Class TestWebServer
-    Implements IDisposable
+    Inherits TestServer
 
     Public ReadOnly Pages As New Dictionary(Of String, Byte())(StringComparer.OrdinalIgnoreCase)
-    Private ReadOnly moListener As New TcpListener(IPAddress.Loopback, 0)
 
     Public Sub New()
-        moListener.Start()
-        moListener.BeginAcceptTcpClient(AddressOf Accepted, Nothing)
+        MyBase.New(0)
     End Sub
 
     Public ReadOnly Property Root As String
@@ -36,15 +67,8 @@ Public Class TestWebServer
         Pages(tcPath) = Text.Encoding.UTF8.GetBytes(tcText)
     End Sub
 
-    Private Sub Accepted(ByVal toResult As IAsyncResult)
-        Dim loClient As TcpClient
-        Try
-            loClient = moListener.EndAcceptTcpClient(toResult)
-            moListener.BeginAcceptTcpClient(AddressOf Accepted, Nothing)
-        Catch ex As ObjectDisposedException
-            Exit Sub
-        End Try
-        Using loStream = loClient.GetStream, loReader As New StreamReader(loStream, Text.Encoding.ASCII, False, 1, True)
+    Protected Overrides Sub Serve(ByVal toStream As NetworkStream)
+        Using loReader As New StreamReader(toStream, Text.Encoding.ASCII, False, 1, True)
             Dim lcTarget As String = loReader.ReadLine().Split(" "c)(1)
             Do While loReader.ReadLine() <> ""
             Loop
@@ -53,39 +77,29 @@ Public Class TestWebServer
             Dim lcHead As String = If(Pages.TryGetValue(lcTarget, laBody), "200 OK", "404 Not Found")
             If laBody Is Nothing Then laBody = New Byte() {}
             Dim laHead As Byte() = Text.Encoding.ASCII.GetBytes("HTTP/1.0 " & lcHead & vbCrLf & "Content-Length: " & laBody.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf)
-            loStream.Write(laHead, 0, laHead.Length)
-            loStream.Write(laBody, 0, laBody.Length)
+            toStream.Write(laHead, 0, laHead.Length)
+            toStream.Write(laBody, 0, laBody.Length)
         End Using
-        loClient.Close()
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose
+    Public Overrides Sub Dispose()
         WebRequest.DefaultWebProxy = Nothing
-        moListener.Stop()
+        MyBase.Dispose()
     End Sub
 End Class
 
 ''' <summary>A mail sink on 127.0.0.1:2525, where the programs' .config files send mail.</summary>
 Public Class TestMailSink
-    Implements IDisposable
+    Inherits TestServer
 
     Public ReadOnly Messages As New List(Of String)
-    Private ReadOnly moListener As New TcpListener(IPAddress.Loopback, 2525)
 
     Public Sub New()
-        moListener.Start()
-        moListener.BeginAcceptTcpClient(AddressOf Accepted, Nothing)
+        MyBase.New(2525)
     End Sub
 
-    Private Sub Accepted(ByVal toResult As IAsyncResult)
-        Dim loClient As TcpClient
-        Try
-            loClient = moListener.EndAcceptTcpClient(toResult)
-            moListener.BeginAcceptTcpClient(AddressOf Accepted, Nothing)
-        Catch ex As ObjectDisposedException
-            Exit Sub
-        End Try
-        Using loStream = loClient.GetStream, loReader As New StreamReader(loStream), loWriter As New StreamWriter(loStream) With {.AutoFlush = True, .NewLine = vbCrLf}
+    Protected Overrides Sub Serve(ByVal toStream As NetworkStream)
+        Using loReader As New StreamReader(toStream), loWriter As New StreamWriter(toStream) With {.AutoFlush = True, .NewLine = vbCrLf}
             loWriter.WriteLine("220 sink")
             Do
                 Dim lcLine As String = loReader.ReadLine()
@@ -106,11 +120,6 @@ Public Class TestMailSink
             Loop
             loWriter.WriteLine("221 bye")
         End Using
-        loClient.Close()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        moListener.Stop()
     End Sub
 End Class
 
