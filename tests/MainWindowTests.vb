@@ -21,6 +21,12 @@ Public Class MainWindowTests
         Return Until(Function() toWindow.Jobs.Count = tnCount AndAlso toWindow.Jobs.All(Function(J) J.Status = Job.MIG_Status.Ready))
     End Function
 
+    Private Shared Sub AddGallery(ByVal toServer As TestWebServer, ByVal toWindow As MainWindow)
+        toWindow.Form.txtLink.Text = Serve(toServer) & "gallery.html"
+        toWindow.Form.btnAddLink.PerformClick()
+        Assert.True(Loaded(toWindow, 1))
+    End Sub
+
     <Fact>
     Public Sub ListDialog_AddsItsLinksWithTheirCommonName()
         Using loServer As New TestWebServer, loWindow As New MainWindow, loDialogs As New Dialogs
@@ -53,25 +59,80 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub Download_SavesEachImageUnderDestinationJobNameAndGroup_AndEmptiesTheJob()
-        Using loServer As New TestWebServer, loWindow As New MainWindow
-            loWindow.Form.txtLink.Text = Serve(loServer) & "gallery.html"
-            loWindow.Form.btnAddLink.PerformClick()
-            Assert.True(Loaded(loWindow, 1))
-            loWindow.Form.rdbGroupByYear.Checked = True
-            Dim loJob As Job = loWindow.Jobs.Single
+    Public Sub ListDialogStartDownloading_SavesEachImageUnderDestinationJobNameAndGroup_AndEmptiesTheJob()
+        Using loServer As New TestWebServer, loWindow As New MainWindow, loDialogs As New Dialogs
+            My.Computer.Clipboard.SetText(Serve(loServer) & "gallery.html")
+            loWindow.Main.Properties.GroupBy = CurrentAppSettings.MIG_GroupBy.Year
             Dim lcGroup As String = Path.Combine(loWindow.Folder, "Holiday photos", Now.Year.ToString)
             ' A name already taken gets a number.
             File.WriteAllText(Path.Combine(Directory.CreateDirectory(lcGroup).FullName, "hills.jpg"), "older")
+            loDialogs.OnDialog = Sub(F)
+                                     CType(Dialogs.Find(F, "chkStart"), CheckBox).Checked = True
+                                     CType(Dialogs.Find(F, "btnAdd"), Button).PerformClick()
+                                 End Sub
+            loWindow.Form.btnAddLinks.PerformClick()
 
-            loJob.DownloadAllImages(False)
-            Assert.True(Until(Function() loJob.PhotoList.Count = 0 And loJob.Status = Job.MIG_Status.Ready))
-
+            Assert.True(Until(Function() File.Exists(Path.Combine(lcGroup, "hills_1.jpg")) AndAlso loWindow.Jobs.Single.PhotoList.Count = 0 And loWindow.Jobs.Single.Status = Job.MIG_Status.Ready))
             Assert.Equal(loServer.Pages("/pics/beach.jpg"), File.ReadAllBytes(Path.Combine(lcGroup, "beach.jpg")))
             Assert.Equal(loServer.Pages("/pics/hills.jpg"), File.ReadAllBytes(Path.Combine(lcGroup, "hills_1.jpg")))
             Assert.Equal(0, loWindow.Form.lstImages.Items.Count)
             Assert.Equal("D", loWindow.Form.btnDownloadPics.Tag)
             Assert.Equal(2L, loWindow.Main.Properties.Stats.ImagesDownloaded)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DownloadButton_StartsTheJobWithTheScreensValues_ThenTheLicenceCheckClosesTheWindow()
+        Using loServer As New TestWebServer, loWindow As New MainWindow, loDialogs As New Dialogs With {.OnDialog = Sub(F) F.Close()}
+            AddGallery(loServer, loWindow)
+            loWindow.Form.txtTitle.Text = "Trip"
+            loWindow.Form.txtDestination.Text = loWindow.Folder
+
+            loWindow.Form.btnDownloadPics.PerformButtonClick()
+            Assert.Equal("Trip", loWindow.Jobs.Single.JobName)
+            Assert.Equal(Job.MIG_Status.Downloading, loWindow.Jobs.Single.Status)
+            Assert.Equal("C", loWindow.Form.btnDownloadPics.Tag)
+            ' The Download button runs the licence check again, and it fails closed.
+            Assert.True(Until(Function() loWindow.Form.IsDisposed))
+            Assert.Equal("This copy is not registered.", loDialogs.Texts.First)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ViewImage_OpensThePreviewWithThePicture()
+        Using loServer As New TestWebServer, loWindow As New MainWindow
+            AddGallery(loServer, loWindow)
+            ' Mono selects items only in a list that has its handle.
+            Assert.NotEqual(IntPtr.Zero, loWindow.Form.lstImages.Handle)
+            loWindow.Form.lstImages.Items(1).Selected = True
+
+            loWindow.Form.tsbViewImg.PerformClick()
+            Dim loPreview As frmImage = Application.OpenForms.OfType(Of frmImage).Single
+            Assert.True(Until(Function() loPreview.pic.Image IsNot Nothing))
+            Assert.Equal(New Size(4, 4), loPreview.pic.Image.Size)
+            loPreview.Close()
+            Assert.Empty(loWindow.Errors)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MissingPage_KeepsItsLinkWithAWarning()
+        Using loServer As New TestWebServer, loWindow As New MainWindow
+            loWindow.Form.txtLink.Text = loServer.Root & "missing.html"
+            loWindow.Form.btnAddLink.PerformClick()
+
+            Dim loNode As TreeNode = loWindow.Form.treLinks.Nodes(0)
+            Assert.True(Until(Function() loNode.ImageKey = "warning.png"))
+            Assert.Equal(loServer.Root & "missing.html", loNode.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Start_WithNoJob_ClosesAtTheLicenceCheckWithoutAnError()
+        Using loWindow As New MainWindow, loDialogs As New Dialogs With {.OnDialog = Sub(F) F.Close()}
+            loWindow.Form.Show()
+            Assert.True(Until(Function() loWindow.Form.IsDisposed))
+            Assert.Empty(loWindow.Errors)
         End Using
     End Sub
 
@@ -102,9 +163,7 @@ Public Class MainWindowTests
     <Fact>
     Public Sub Reload_LoadsThePageAgain()
         Using loServer As New TestWebServer, loWindow As New MainWindow
-            loWindow.Form.txtLink.Text = Serve(loServer) & "gallery.html"
-            loWindow.Form.btnAddLink.PerformClick()
-            Assert.True(Loaded(loWindow, 1))
+            AddGallery(loServer, loWindow)
             loServer.Add("/gallery.html", "<html><body><a href=""/view/sea.jpg""><img src=""/thumbs/sea.jpg""></a></body></html>")
 
             loWindow.Form.ctxReloadLnk.PerformClick()

@@ -194,8 +194,11 @@ Public Class MainWindow
 
     Public ReadOnly Folder As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath, "obmeto-" & Guid.NewGuid.ToString("N"))).FullName
     Public ReadOnly Form As Obmeto.ImageGrabber.frmMain2
+    ''' <summary>Exceptions that reached the UI thread's handler, as StartUpApp's would.</summary>
+    Public ReadOnly Errors As New List(Of Exception)
 
     Public Sub New()
+        AddHandler Application.ThreadException, AddressOf UIThreadException
         IO.Directory.SetCurrentDirectory(Folder)
         IO.File.Copy(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SettingsModel.msf"), IO.Path.Combine(Folder, "SettingsModel.msf"))
         ' The update check is marked as done, so building Main starts no updater.
@@ -221,7 +224,12 @@ Public Class MainWindow
         Return GetType(Obmeto.ImageGrabber.frmMain2).InvokeMember(tcName, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.GetProperty Or Reflection.BindingFlags.GetField Or Reflection.BindingFlags.InvokeMethod, Nothing, Form, taArgs)
     End Function
 
+    Private Sub UIThreadException(ByVal sender As Object, ByVal e As Threading.ThreadExceptionEventArgs)
+        Errors.Add(e.Exception)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
+        RemoveHandler Application.ThreadException, AddressOf UIThreadException
         Form.NFCB.Visible = False
         Jobs.Clear()
         Form.Dispose()

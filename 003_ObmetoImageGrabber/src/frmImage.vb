@@ -32,9 +32,9 @@ Public Class frmImage
         DefaultValue(True)> _
     Public Property AeroEnabled() As Boolean
         Get
-            ' DWM exists only from major version 6, so earlier systems report False without
+            ' DWM exists only on Windows from major version 6, so other systems report False without
             ' calling dwmapi.dll.
-            If Environment.OSVersion.Version.Major >= 6 Then
+            If Environment.OSVersion.Platform = PlatformID.Win32NT AndAlso Environment.OSVersion.Version.Major >= 6 Then
                 Dim enabled As Boolean
                 AeroAPIs.DwmIsCompositionEnabled(enabled)
                 Return enabled
@@ -122,7 +122,7 @@ Public Class frmImage
         Public Sub New()
             ' A window created with empty CreateParams is never shown. It exists only to receive
             ' messages sent to all top-level windows.
-            Dim cp As New CreateParams
+            Dim cp As New CreateParams With {.Caption = ""}
             Me.CreateHandle(cp)
         End Sub
         Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
@@ -654,7 +654,7 @@ Public Class AeroAPIs
     Public Class HookWindow : Inherits NativeWindow
         Public Event MessageArrived(ByVal sender As Object, ByVal e As EventArgs)
         Public Sub New()
-            Dim cp As New CreateParams
+            Dim cp As New CreateParams With {.Caption = ""}
             Me.CreateHandle(cp)
         End Sub
         Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)

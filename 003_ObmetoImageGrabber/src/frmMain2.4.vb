@@ -429,10 +429,12 @@ Partial Public Class frmMain2
     End Sub
 
     Private Sub txtTag_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtTag.Validating
-        If chkTag.Checked Then
-            loMain.Jobs(treLinks.SelectedNode.Name).Tag = txtTag.Text
-        Else
-            loMain.Jobs(treLinks.SelectedNode.Name).Tag = Nothing
+        If Not treLinks.SelectedNode Is Nothing Then
+            If chkTag.Checked Then
+                loMain.Jobs(treLinks.SelectedNode.Name).Tag = txtTag.Text
+            Else
+                loMain.Jobs(treLinks.SelectedNode.Name).Tag = Nothing
+            End If
         End If
     End Sub
 
@@ -688,8 +690,10 @@ Partial Public Class frmMain2
 
 
     Private Sub txtName_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtName.Validating
-        txtName.Text = SharedClass.NormalizeFullFileName(txtName.Text)
-        loMain.Jobs(treLinks.SelectedNode.Name).NewName = txtName.Text
+        If Not treLinks.SelectedNode Is Nothing Then
+            txtName.Text = SharedClass.NormalizeFullFileName(txtName.Text)
+            loMain.Jobs(treLinks.SelectedNode.Name).NewName = txtName.Text
+        End If
     End Sub
 
 #End Region ' Rename
@@ -820,7 +824,7 @@ Partial Public Class frmMain2
         If loNode Is Nothing Then Exit Sub
         Dim loJob As Job = loMain.Jobs(tcKey)
 
-        loNode.Text = loJob.JobName
+        If loJob.JobName <> Nothing Then loNode.Text = loJob.JobName
         loNode.ImageKey = IIf(tbSuccess, "arrow_right_green.png", "warning.png")
         loNode.SelectedImageKey = loNode.ImageKey
         If treLinks.SelectedNode Is loNode Then treLinks_AfterSelect(treLinks, Nothing)
