@@ -195,6 +195,7 @@ Public Class frmMain
 
                 llGettingInfo = False
                 loFic.LoadFile(lcRemoteFileInfo, loRemoteApp, "1A428022-CDE5-471B-B41F-151A7D845887")
+                My.Computer.FileSystem.DeleteFile(lcRemoteFileInfo)
 
                 CheckVersion()
 
@@ -226,6 +227,8 @@ Public Class frmMain
                 Me.WindowState = FormWindowState.Normal
 
             End If
+
+            btnUpdate.Enabled = Not llGettingInfo
 
             If Not loHttp.ErrorOcurred Is Nothing Then
 
@@ -261,6 +264,7 @@ Public Class frmMain
 
     Private Sub btnUpdate_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnUpdate.Click
 
+        btnUpdate.Enabled = False
         loHttp.DownloadFileAsync(loCurrentApp.SetupWebLocation, lcRemoteFile)
 
         rtf1.Text = GetStringValue("su_down_ini")
