@@ -45,7 +45,7 @@ Public Class CommonLibTests
 
     <Fact>
     Public Sub HTTP_DownloadsBlockingAndAsync_AndReportsAMissingPageAsFailed()
-        Using loServer As New TestWebServer, loHttp As New HTTP(HTTP.HTTP_Mode.Silent, 1)
+        Using loServer As New TestWebServer, loHttp As New HTTP(HTTP.HTTP_Mode.Silent, 1), loDialogs As New Dialogs
             loServer.Add("/file.bin", "0123456789")
             Dim lcLocal As String = Path.Combine(mcDir, "file.bin")
             Assert.True(loHttp.DownloadFile(loServer.Root & "file.bin", lcLocal, False))
@@ -64,7 +64,37 @@ Public Class CommonLibTests
             Assert.True(Until(Function() loResults.Count = 2))
             Assert.False(loResults(1))
             Assert.IsType(Of Net.WebException)(loHttp.ErrorOcurred)
+
+            ' A file that cannot be created fails the download, and its error is kept.
+            loHttp.DownloadFileAsync(loServer.Root & "file.bin", Path.Combine(mcDir, "none", "file.bin"))
+            Assert.True(Until(Function() loResults.Count = 3))
+            Assert.False(loResults(2))
+            Assert.IsType(Of DirectoryNotFoundException)(loHttp.ErrorOcurred)
+
+            ' A cancelled download leaves alone a file it never opened.
+            loHttp.Cancel()
+            Assert.False(loHttp.DownloadFile(loServer.Root & "file.bin", lcLocal, False))
+            Assert.Equal("0123456789", File.ReadAllText(lcLocal))
+
+            ' Each length asked for frees its connection (two at a time to a new host).
+            loHttp.Timeout = 2
+            For lnTry As Integer = 1 To 3
+                Assert.Equal(10L, loHttp.GetRemoteFileLength(loServer.Root.Replace("127.0.0.1", "localhost") & "file.bin", False))
+            Next
+            Assert.Equal(HTTP.HTTP_Status.Ready, loHttp.Status)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub AppSettings_LatestVersion_AndUpdateAfterARemove()
+        Dim loSettings As New AppSettings("MIG")
+        Assert.Null(loSettings.GetLatestVersion)
+        For lnIndex As Integer = 0 To 2
+            loSettings.AddVersion(New AppSettingsVersion("MIG", lnIndex) With {.AppChange = lnIndex})
+        Next
+        loSettings.RemoveVersion(0)
+        loSettings.UpdateVersion(New AppSettingsVersion("MIG", 2) With {.AppChange = 5})
+        Assert.Equal({1, 5}, loSettings.Versions.Select(Function(V) V.AppChange))
     End Sub
 
     <Fact>

@@ -343,16 +343,17 @@ Public Class AppSettings
     ''' </summary>
     ''' <param name="toVersion">The version that replaces the one with the same index</param>
     Public Sub UpdateVersion(ByVal toVersion As AppSettingsVersion)
-        ' Stores toVersion itself, not a copy. Index must lie in 0..Count-1, or the list
-        ' throws ArgumentOutOfRangeException.
-        moVersions(toVersion.Index) = toVersion
+        ' Stores toVersion itself, not a copy, in place of the entry with its Index. When no entry
+        ' has that Index, the list throws ArgumentOutOfRangeException.
+        moVersions(moVersions.FindIndex(Function(V) V.Index = toVersion.Index)) = toVersion
         mbHasChanges = True
     End Sub
     ''' <summary>
     ''' Returns the latest commited version of the application
     ''' </summary>
     Public Function GetLatestVersion() As String
-        ' Throws ArgumentOutOfRangeException when no version has been added yet.
+        ' Nothing when no version has been added yet.
+        If moVersions.Count = 0 Then Return Nothing
         Return moVersions(moVersions.Count - 1).Version
     End Function
     ''' <summary>
@@ -368,12 +369,13 @@ Public Class AppSettings
         If tlHide Then
             CMd = " hide"
         End If
-        Dim Pr As New Process
-        With Pr
-            .StartInfo.FileName = "Obmeto.SoftwareUpdater.exe"
-            .StartInfo.Arguments = """" & FileName & """ " & tnLanguageCode & CMd
-            .Start()
-        End With
+        Using Pr As New Process
+            With Pr
+                .StartInfo.FileName = "Obmeto.SoftwareUpdater.exe"
+                .StartInfo.Arguments = """" & FileName & """ " & tnLanguageCode & CMd
+                .Start()
+            End With
+        End Using
     End Sub
     Protected Sub OnPropertyChanged(ByVal name As String)
         RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(name))

@@ -2,7 +2,7 @@ Imports System.ComponentModel
 
 ''' <summary>
 ''' One entry of the version history. Index is fixed at construction and
-''' AppSettings.UpdateVersion uses it as the list position.
+''' AppSettings.UpdateVersion finds the entry to replace by it.
 ''' </summary>
 <Serializable()> _
 Public Class AppSettingsVersion

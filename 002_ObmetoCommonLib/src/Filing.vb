@@ -3,14 +3,15 @@ Public Class Filing
     Private formatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
     Private loEncrypter As New Crypt
 
-    Public Sub LoadFile(tcFilePath As String, ByRef toObject As Object)
+    Public Function LoadFile(tcFilePath As String, ByRef toObject As Object) As Boolean
         Try
             loEncrypter.DecryptFileToObject(toObject, tcFilePath, "")
+            LoadFile = True
         Catch ex As Exception
             My.Computer.Clipboard.SetText(ex.Message)
             ObmetoMsgBox(ex.Message)
         End Try
-    End Sub
+    End Function
 
     Public Function LoadFile(tcFilePath As String, ByRef toObject As Object, tcPassword As String) As Boolean
 
@@ -63,7 +64,7 @@ Public Class Filing
         'hide folder/directory
         Dim di As System.IO.DirectoryInfo
         di = New System.IO.DirectoryInfo(tcPath)
-        di.Attributes = System.IO.FileAttributes.Hidden
+        di.Attributes = di.Attributes Or System.IO.FileAttributes.Hidden
     End Sub
 
     ''' <summary>Returns a stream for reading the specified file.</summary>
@@ -120,8 +121,9 @@ Public Class Filing
     Public Function MergeFiles(tcOriginal As String, tcDestination As String) As Integer
         Dim lnFileLen As Integer = -1
         Dim FS1 As New System.IO.FileStream(tcOriginal, IO.FileMode.Open, IO.FileAccess.Read)
-        Dim fs2 As New System.IO.FileStream(tcDestination, IO.FileMode.OpenOrCreate, IO.FileAccess.ReadWrite)
+        Dim fs2 As System.IO.FileStream = Nothing
         Try
+            fs2 = New System.IO.FileStream(tcDestination, IO.FileMode.OpenOrCreate, IO.FileAccess.ReadWrite)
             lnFileLen = FS1.Length
             Dim bytes(lnFileLen - 1) As Byte
             FS1.Read(bytes, 0, lnFileLen)
@@ -132,7 +134,7 @@ Public Class Filing
             ObmetoMsgBox(ex)
         Finally
             FS1.Close()
-            fs2.Close()
+            If fs2 IsNot Nothing Then fs2.Close()
         End Try
 
         Return lnFileLen
@@ -142,8 +144,9 @@ Public Class Filing
     Public Function MergeFiles(tcOriginal As String, tcDestination As String, ByRef tnStart As Long, ByRef tnLenght As Long) As Boolean
         Dim llRet As Boolean = False
         Dim FS1 As New System.IO.FileStream(tcOriginal, IO.FileMode.Open, IO.FileAccess.Read)
-        Dim fs2 As New System.IO.FileStream(tcDestination, IO.FileMode.OpenOrCreate, IO.FileAccess.ReadWrite)
+        Dim fs2 As System.IO.FileStream = Nothing
         Try
+            fs2 = New System.IO.FileStream(tcDestination, IO.FileMode.OpenOrCreate, IO.FileAccess.ReadWrite)
             Dim lnLenght As Long = FS1.Length
             Dim bytes(lnLenght - 1) As Byte
             FS1.Read(bytes, 0, lnLenght)
@@ -158,7 +161,7 @@ Public Class Filing
             ObmetoMsgBox(ex)
         Finally
             FS1.Close()
-            fs2.Close()
+            If fs2 IsNot Nothing Then fs2.Close()
         End Try
 
         Return llRet

@@ -240,7 +240,7 @@ Public Class HTTP
         Dim request As System.Net.HttpWebRequest = Nothing
 
         ' In background mode DownloadFileAsync has already set Working, and RunWorkerCompleted
-        ' sets Ready.
+        ' sets Ready; a blocking call sets Ready itself when it ends.
         If Not (lbIsAsync) Then mnStatus = HTTP_Status.Working
 
         mnTotalBytes = 0
@@ -312,6 +312,7 @@ Public Class HTTP
 
                 ' HttpWebResponse reports -1 when the server sends no Content-Length.
                 Len = response.ContentLength
+                response.Close()
 
                 Exit While
 
@@ -323,6 +324,7 @@ Public Class HTTP
                     tmp -= 1
 
                 Else
+                    If Not (lbIsAsync) Then mnStatus = HTTP_Status.Ready
                     ' In blocking mode the error is shown to the user and -1 is returned.
                     ' Otherwise it is kept in ErrorOcurred and reported through the event.
                     If Not (tbAsync) Then
@@ -348,6 +350,8 @@ Public Class HTTP
             End Try
 
         End While
+
+        If Not (lbIsAsync) Then mnStatus = HTTP_Status.Ready
 
         If tbAsync Then
 
@@ -474,7 +478,7 @@ Public Class HTTP
 
                     DownloadFile = Nothing
 
-                    Exit Function
+                    GoTo Fim
 
                 End If
 
@@ -486,10 +490,12 @@ Saida:
         If Not (lbCancel) Then
             ' FileMode.Create truncates an existing file. The file is only opened once a response
             ' has been obtained.
-            Dim fst As New System.IO.FileStream(lcRealPath, IO.FileMode.Create)
+            Dim fst As System.IO.FileStream = Nothing
             Dim cur As Long = 0
 
             Try
+
+                fst = New System.IO.FileStream(lcRealPath, IO.FileMode.Create)
 
                 If Not (lbIsAsync) Then
 
@@ -517,7 +523,6 @@ Saida:
                     For tmp = 0 To (Me.StartByte - 1)
                         response.GetResponseStream.ReadByte()
                     Next
-                    Stop
                 End If
 
                 Do
@@ -599,7 +604,7 @@ Saida:
 
                     ' Errors while closing are ignored so that they do not replace the download's
                     ' own result.
-                    fst.Close()
+                    If fst IsNot Nothing Then fst.Close()
                     response.GetResponseStream.Close()
 
                 Catch Sem As Exception
@@ -609,16 +614,21 @@ Saida:
 
             End Try
 
+            ' DeleteData is the default from every constructor, so a cancelled download loses its
+            ' partial file unless KeepData is chosen. A file this download never opened is kept.
+            If lbCancel And mnCancelAction = HTTP_CancelAction.DeleteData Then
+
+                If My.Computer.FileSystem.FileExists(lcRealPath) Then My.Computer.FileSystem.DeleteFile(lcRealPath)
+
+            End If
+
+        ElseIf response IsNot Nothing Then
+
+            response.Close()
+
         End If
 
-
-        ' DeleteData is the default from every constructor, so a cancelled download loses its
-        ' partial file unless KeepData is chosen.
-        If lbCancel And mnCancelAction = HTTP_CancelAction.DeleteData Then
-
-            If My.Computer.FileSystem.FileExists(lcRealPath) Then My.Computer.FileSystem.DeleteFile(lcRealPath)
-
-        End If
+Fim:
 
         ' In background mode, completion is raised from RunWorkerCompleted instead.
         If Not (lbIsAsync) Then
@@ -722,7 +732,7 @@ Saida:
                 .UserAgent = "Mozilla/5.0 (Windows NT 6.1) AppleWebKit/535.7 (KHTML, like Gecko) Chrome/16.0.912.63 Safari/535.7"
             End If
 
-            .CookieContainer = SharedClass.GetCookies()
+            If tlWithCookies Then .CookieContainer = SharedClass.GetCookies()
             webResponse = .GetResponse()
         End With
 
@@ -825,8 +835,10 @@ Saida:
 
         mnStatus = HTTP_Status.Ready
 
-        ' Success is judged by whether DoWork returned a path.
-        RaiseEvent DownloadCompleted(e.Result <> Nothing, e.Result)
+        ' Success is judged by whether DoWork returned a path; an error it threw is kept in
+        ' ErrorOcurred.
+        If e.Error IsNot Nothing Then moError = e.Error
+        RaiseEvent DownloadCompleted(e.Error Is Nothing AndAlso e.Result <> Nothing, If(e.Error Is Nothing, e.Result, Nothing))
 
 
     End Sub

@@ -78,7 +78,7 @@ Public Class Packing
         Dim gzIn As GZipStream = Nothing
         Dim gzBytes As Byte() = Nothing
         Try
-            FileStreamIn = New FileStream(sourceFile, FileMode.Open)
+            FileStreamIn = New FileStream(sourceFile, FileMode.Open, FileAccess.Read)
             gzIn = New GZipStream(FileStreamIn, CompressionMode.Decompress, True)
             FileStreamOut = New FileStream(destinationFile, FileMode.Create)
             ' Copies in 4096-byte chunks until Read returns 0 at the end of the gzip data.

@@ -62,7 +62,7 @@ Public Class SettingsMX
         tw.Close()
       End Using
     Catch ex As Exception
-      Diagnostics.Debugger.Break()
+      ObmetoMsgBox(ex)
     End Try
   End Sub
 
