@@ -195,6 +195,19 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Public Sub CtrlV_PutsPlainTextInTitleAndDestinationOnce()
+        Using loWindow As New MainWindow
+            My.Computer.Clipboard.SetText("Trip")
+            For Each lcBox As String In {"txtTitle", "txtDestination"}
+                Dim loKey As New KeyEventArgs(Keys.Control Or Keys.V)
+                loWindow.Member(lcBox & "_KeyDown", loWindow.Form, loKey)
+                Assert.True(loKey.SuppressKeyPress)
+                Assert.Equal("Trip", CType(loWindow.Member(lcBox), Control).Text)
+            Next
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Feedback_ReachesTheMailSink()
         Using loSink As New TestMailSink, loWindow As New MainWindow, loDialogs As New Dialogs
             loDialogs.OnDialog = Sub(F)

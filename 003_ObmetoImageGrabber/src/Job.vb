@@ -391,12 +391,12 @@ Public Class Job
             If loProp.DowanloadTIFF Then
                 loLinks = Regex.Matches(tcSource, "(?<=href="")[^""]*\.loc\.gov\/[^""]*\.tif(?="")", RegexOptions.IgnoreCase)
 
-                If loLinks.Count = 0 Then loLinks = Regex.Matches(tcSource, "(?<=href="")[^""]*\.loc\.gov\/[^""]*\fv.jpg(?="")", RegexOptions.IgnoreCase)
+                If loLinks.Count = 0 Then loLinks = Regex.Matches(tcSource, "(?<=href="")[^""]*\.loc\.gov\/[^""]*v.jpg(?="")", RegexOptions.IgnoreCase)
             Else
-                loLinks = Regex.Matches(tcSource, "(?<=href="")[^""]*\.loc\.gov\/[^""]*\fv.jpg(?="")", RegexOptions.IgnoreCase)
+                loLinks = Regex.Matches(tcSource, "(?<=href="")[^""]*\.loc\.gov\/[^""]*v.jpg(?="")", RegexOptions.IgnoreCase)
             End If
 
-            If loLinks.Count = 0 Then loLinks = Regex.Matches(tcSource, "(?<=href="")[^""]*\.loc\.gov\/[^""]*\fr.jpg(?="")", RegexOptions.IgnoreCase)
+            If loLinks.Count = 0 Then loLinks = Regex.Matches(tcSource, "(?<=href="")[^""]*\.loc\.gov\/[^""]*r.jpg(?="")", RegexOptions.IgnoreCase)
 
             loImgs = Regex.Matches(tcSource, "(?<=href="")[^""]*\.loc\.gov\/[^""]*_150px.jpg(?="")", RegexOptions.IgnoreCase)
         Else
@@ -431,9 +431,8 @@ Public Class Job
                     lcLastLink = lcLastLink.Replace("&size=resize&fromthumbnail=true", "&size=original")
                 ElseIf mcMainPage.ToLower.Contains("www.loc.gov/") Then
                     ' For this host the full link is the first href after the image, not the one
-                    ' before it. FirstOrDefault returns Nothing when there is none, and .Value on
-                    ' that throws.
-                    lcLastLink = (From MH As Match In loLinks Where MH.Index > loLink.Index).FirstOrDefault.Value
+                    ' before it. With none, the image is its own link.
+                    lcLastLink = (From MH As Match In loLinks Where MH.Index > loLink.Index).FirstOrDefault?.Value
                 End If
 
                 ' This must advance after the lookup above, so that one href is never paired with
@@ -452,7 +451,7 @@ Public Class Job
 
                 If Not lcLastLink = Nothing And Not lcTempLink = Nothing Then
                     If CheckExtension(lcTempLink) Then
-                        If Not lcLastLink.ToLower.StartsWith("http://") Then
+                        If Not (lcLastLink.ToLower.StartsWith("http://") Or lcLastLink.ToLower.StartsWith("https://")) Then
                             If mcMainPage.ToLower.EndsWith("index.html") Then
                                 lcLastLink = mcMainPage.Replace("index.html", lcLastLink)
                             Else
@@ -466,7 +465,7 @@ Public Class Job
 
                         ' The thumbnail is resolved separately only when it differs from the full
                         ' link, because the UseThumb case was already copied above.
-                        If Not lcTempLink.ToLower.StartsWith("http://") And Not lbUseThumb Then
+                        If Not (lcTempLink.ToLower.StartsWith("http://") Or lcTempLink.ToLower.StartsWith("https://")) And Not lbUseThumb Then
                             If mcMainPage.ToLower.EndsWith("index.html") Then
                                 lcTempLink = mcMainPage.Replace("index.html", lcTempLink)
                             Else
@@ -1386,10 +1385,11 @@ Public Class Job
         Dim lcResult As String = Nothing
 
         If tcDefault = "" Then
-            Dim lcStart As String = Replace(Replace(tcLink, "http://", Nothing), "HTTP://", Nothing)
+            Dim lcScheme As String = If(tcLink.ToLower.StartsWith("https://"), "https://", "http://")
+            Dim lcStart As String = Replace(tcLink, lcScheme, Nothing, Compare:=CompareMethod.Text)
             Dim lcTemp() As String = lcStart.Split("/")
 
-            lcResult = "http://" + lcTemp(0)
+            lcResult = lcScheme + lcTemp(0)
 
             If tlWithEndSlash Then lcResult += "/"
         Else
@@ -1411,11 +1411,10 @@ Public Class Job
         Dim loIgnoreList As List(Of String)
         Dim lcItem As IgnoreItem
 
-        ' An empty IgnoreExpressions also skips the auto-ignore list and the repeat check, because
-        ' under VB rules = Nothing is true for an empty string as well as for null.
-        If Not loProp.IgnoreExpressions = Nothing Then
-            If Not loProp.IgnoreExpressions = String.Empty Or loProp.FilterUnrelated Then
-                loIgnoreList = loProp.IgnoreExpressions.Split(";").ToList
+        ' The auto-ignore list and the repeat check also run with no IgnoreExpressions.
+        If Not loProp.IgnoreExpressions = Nothing Or loProp.FilterUnrelated Or loProp.FilterRepeated Then
+            If Not loProp.IgnoreExpressions = String.Empty Or loProp.FilterUnrelated Or loProp.FilterRepeated Then
+                loIgnoreList = ("" & loProp.IgnoreExpressions).Split(";").ToList
 
                 If loProp.FilterUnrelated Then loIgnoreList.AddRange(ccAutoIgnore.Split("|").ToList)
 

@@ -101,7 +101,7 @@ Option Infer Off
         Set(ByVal value As Job)
             For lnX As Integer = 0 To Me.Count - 1
                 If MyBase.Item(lnX).Key = tcKey Then
-                    MyBase.Item(lnX) = New Job(loProp)
+                    MyBase.Item(lnX) = value
                 End If
             Next
         End Set
@@ -130,8 +130,7 @@ Option Infer Off
             Dim loFiling As New CommonLib.Filing
             ' Any failure while reading the file makes this return False, as does a missing file.
             Try
-                loFiling.LoadFile(lcJobsFile, moTempJobs)
-                lbReturn = True
+                lbReturn = loFiling.LoadFile(lcJobsFile, moTempJobs)
             Catch ex As Exception
                 lbReturn = False
             End Try

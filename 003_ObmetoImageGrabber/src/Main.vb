@@ -196,7 +196,7 @@ Public Class Main
 #Region " Save image "
     ''' <summary>
     ''' Replaces the file name with the job's NewName and keeps the original extension; a name
-    ''' ending in "." gets ".jpg".
+    ''' ending in "." or with no extension gets ".jpg".
     ''' </summary>
     Private Function Rename(ByVal tcPath As String, ByVal tcKey As String) As String
         Dim lcFileName As String
@@ -207,15 +207,15 @@ Public Class Main
         lcExtention = ""
         If moJobs(tcKey).Rename And moJobs(tcKey).NewName <> Nothing Then
             Dim lnExt As Integer = tcPath.LastIndexOf(".")
-            lcExtention = tcPath.Substring(lnExt, tcPath.Length - lnExt)
+            lcExtention = If(lnExt < lcFileName.Length, ".", tcPath.Substring(lnExt, tcPath.Length - lnExt))
             If lcExtention = "." Then lcExtention = ".jpg"
             Rename = lcFileName & moJobs(tcKey).NewName & lcExtention
         End If
         ' Shortening is only attempted when the full path is over 260 characters.
         If Rename.Length > 260 Then
-            Dim lcUnformated As String = lcFileName & moJobs(tcKey).NewName
+            Dim lcUnformated As String = Rename.Substring(lcFileName.Length, Rename.Length - lcFileName.Length - lcExtention.Length)
             Dim lnRecorte As Integer = 255 - lcFileName.Length - lcExtention.Length
-            Rename = String.Format("{0}\{1}{2}", lcFileName, Left(lcUnformated, lnRecorte), lcExtention)
+            Rename = String.Format("{0}{1}{2}", lcFileName, Left(lcUnformated, lnRecorte), lcExtention)
         End If
     End Function
 

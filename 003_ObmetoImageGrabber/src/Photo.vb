@@ -412,6 +412,7 @@ Imports System.Web
   ''' <param name="tlGetTiff">Indicates if tiff or jpeg should be downloaded</param>
   Public Sub LoadFinalLinkAsync(ByVal tlGetTiff As Boolean)
 
+    llCanceled = False
     mcStatusDescription = GetStringValue("get_lnk")
     mnStatus = PHOTO_STATUS.LoadingFinalLink
 
@@ -482,6 +483,7 @@ Imports System.Web
     Dim lcGuid As String = mcKey & Now.Ticks.ToString
 
     llCanceled = False
+    lbRetried = False
 
     ' Only a missing final link together with an image already set from a stream takes the save
     ' branch below.
@@ -504,7 +506,7 @@ Imports System.Web
       ' thumbnail address is downloaded instead, except for links on those two hosts. The name
       ' then takes the thumbnail's extension, so "pic.jpg" with thumbnail "t.png" becomes
       ' "pic.jpg.png".
-      If Not CheckExtension(mcFinalLink) And CheckExtension(mcThumbnail) And Not mcFinalLink.ToLower.Contains("imgbox.com") And Not mcFinalLink.ToLower.Contains("cocoimage.com") Then
+      If Not CheckExtension(mcFinalLink) And CheckExtension(mcThumbnail) And Not (mcFinalLink & "").ToLower.Contains("imgbox.com") And Not (mcFinalLink & "").ToLower.Contains("cocoimage.com") Then
                   Dim lcExt = mcName.Split(".")(mcName.Split(".").Length - 1).ToLower
 
                   If lcExt <> mcThumbnail.Split(".")(mcThumbnail.Split(".").Length - 1).ToLower Then
@@ -528,7 +530,7 @@ Imports System.Web
       mcStatusDescription = GetStringValue("down_fin_u")
       mnStatus = PHOTO_STATUS.Downloaded
 
-      RaiseEvent ImageDownloaded(mcKey, My.Computer.FileSystem.SpecialDirectories.Temp & "\" & mcKey & ".mtmp", False)
+      RaiseEvent ImageDownloaded(mcKey, My.Computer.FileSystem.SpecialDirectories.Temp & "\" & mcKey & ".mtmp", True)
     End If
 
   End Sub
@@ -752,7 +754,6 @@ Imports System.Web
       End Select
     Else
       lbTimerControl = True
-      lbRetried = False
     End If
   End Sub
 
@@ -816,8 +817,9 @@ Imports System.Web
       mcName += lcExt
     End If
 
-    Dim lcTemp As String() = mcFinalLink.Split(".")
+    Dim lcTemp As String() = mcFinalLink.Split("?"c)(0).Split(".")
     Dim lcCurrentExtension = lcTemp(lcTemp.GetUpperBound(0))
+    If lcCurrentExtension.Contains("/") Then lcCurrentExtension = "jpg"
 
     mcName = Left(mcName, mcName.LastIndexOf(".")) & "." & lcCurrentExtension
 

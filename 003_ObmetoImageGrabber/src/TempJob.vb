@@ -179,7 +179,7 @@ Public Class TempJob
 
             mbRename = .Rename
             mcNewName = .NewName
-            mlDoExploratory = .DoExploratory
+            mlDoExploratory = False
             ' Without a web image, WebImage stays Nothing.
             If Not (.WebImage Is Nothing) Then
                 moWebIcon = loFile.CloneObject(.WebImage)

@@ -226,6 +226,7 @@ Public Class frmImage
         Dim rcCopy As New RECT(bounds.Left - 15, bounds.Top - 15, bounds.Right + 15, bounds.Bottom + 15)
 
         Dim hFont As IntPtr = fnt.ToHfont()
+        Dim dibsec As IntPtr = IntPtr.Zero
         Try
             Dim renderer As New Windows.Forms.VisualStyles.VisualStyleRenderer(Windows.Forms.VisualStyles.VisualStyleElement.Window.Caption.Active)
             dib.bmiHeader.biSize = Runtime.InteropServices.Marshal.SizeOf(dib.bmiHeader)
@@ -237,7 +238,7 @@ Public Class frmImage
             ' DTT_COMPOSITED writes alpha, which needs 32 bits per pixel.
             dib.bmiHeader.biBitCount = 32
 
-            Dim dibsec As IntPtr = AeroAPIs.CreateDIBSection(hDC, dib, 0, Nothing, IntPtr.Zero, 0)
+            dibsec = AeroAPIs.CreateDIBSection(hDC, dib, 0, Nothing, IntPtr.Zero, 0)
             ' bmp receives the DC's original bitmap and oldbmp its original font. Both are
             ' selected back before the DC, font and DIB are deleted, because a GDI object must not
             ' be deleted while it is selected into a DC.
@@ -252,7 +253,9 @@ Public Class frmImage
             ' A count of -1 draws the whole string.
             AeroAPIs.DrawThemeTextEx(renderer.Handle, paintDC, 0, 0, text, -1, flags, rc, opts)
             AeroAPIs.BitBlt(hDC, rcCopy.Left, rcCopy.Top, rcCopy.Right - rcCopy.Left, rcCopy.Bottom - rcCopy.Top, paintDC, 0, 0, SRCCOPY)
+        Catch ex As Exception
 
+        Finally
             AeroAPIs.SelectObject(paintDC, oldbmp)
             AeroAPIs.SelectObject(paintDC, bmp)
 
@@ -262,8 +265,6 @@ Public Class frmImage
             ' Graphics cannot be used between GetHdc and ReleaseHdc, so this must stay after all
             ' GDI work on hDC.
             Graphics.ReleaseHdc(hDC)
-        Catch ex As Exception
-
         End Try
     End Sub
     'Automaticaly redraw this labels

@@ -268,6 +268,7 @@ Partial Public Class frmMain2
                 e.SuppressKeyPress = True
                 LinksFromCB()
             Else
+                e.SuppressKeyPress = True
                 txtDestination.Text = My.Computer.Clipboard.GetText
             End If
         End If
@@ -339,6 +340,7 @@ Partial Public Class frmMain2
                 e.SuppressKeyPress = True
                 LinksFromCB()
             Else
+                e.SuppressKeyPress = True
                 txtTitle.Text = My.Computer.Clipboard.GetText
             End If
         End If
