@@ -93,9 +93,8 @@ Public MustInherit Class Base
 			lcExt = gaStrings(gaStrings.GetUpperBound(0))
 			lcExt = lcExt.ToLower
 			
-			' Contains is a substring test on the joined list. So "pg", "if" or an empty tail
-			' from a trailing dot also count as an extension.
-			llResult = lcExtensions.Contains(lcExt)
+			' The tail must equal one of the listed extensions.
+			llResult = lcExtensions.Split("|"c).Contains(lcExt)
 			
 		End If
 		

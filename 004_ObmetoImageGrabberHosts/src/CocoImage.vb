@@ -16,7 +16,7 @@ Public Class CocoImage
 		
 		' separate the number from the link
 		Dim loMatch As Match = Regex.Match(tcLink, _
-		                                   "(?<==)\d*", _
+		                                   "(?<==)\d+", _
 		                                   RegexOptions.IgnoreCase)
 		
 		Dim lcLookstring As String = ""

@@ -13,24 +13,23 @@ Public Class Facebook2
             ' A cached copy is returned when available instead of refetching.
             wc.CachePolicy = New Cache.RequestCachePolicy(Cache.RequestCacheLevel.CacheIfAvailable)
             
-            Dim loStrm = wc.OpenRead(tcLink)
+            Using loStrm = wc.OpenRead(tcLink)
 
-            Dim loBuf(8) As Byte
-            Dim lnRead As Integer = 1
-            Dim loMs As MemoryStream = New MemoryStream
-            Dim loEcd As New UTF8Encoding
+                Dim loBuf(8) As Byte
+                Dim lnRead As Integer = 1
+                Dim loMs As MemoryStream = New MemoryStream
+                Dim loEcd As New UTF8Encoding
 
-            ' The whole response is buffered before decoding, so UTF-8 characters split across
-            ' reads decode correctly.
-            While lnRead > 0
-                lnRead = loStrm.Read(loBuf, 0, 8)
-                If lnRead > 0 Then
-                    loMs.Write(loBuf, 0, lnRead)
-                End If
-            End While
-            loSb.Append(loEcd.GetString(loMs.ToArray()))
-
-            File.WriteAllText("C:\face.txt", loSb.ToString())
+                ' The whole response is buffered before decoding, so UTF-8 characters split across
+                ' reads decode correctly.
+                While lnRead > 0
+                    lnRead = loStrm.Read(loBuf, 0, 8)
+                    If lnRead > 0 Then
+                        loMs.Write(loBuf, 0, lnRead)
+                    End If
+                End While
+                loSb.Append(loEcd.GetString(loMs.ToArray()))
+            End Using
 
             Return loSb.ToString()
         End Using

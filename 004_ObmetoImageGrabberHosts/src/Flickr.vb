@@ -153,6 +153,7 @@ Public Class Flickr
         Dim lcSource As String, loMatch As MatchCollection, laWords() As String, loLinks As List(Of String)
         Dim lcResult As String = Nothing
 
+        mcError = Nothing
         Try
             lcSource = GetSource(tcPageLink)
 
@@ -388,8 +389,7 @@ Public Class Flickr
         ElseIf tcResult = Nothing Then
             RaiseEvent LinkGrabed(Nothing, False)
         Else
-            ' Success means no error message has been recorded on this instance so far, not
-            ' just during this lookup.
+            ' Success means no error message has been recorded during this lookup.
             RaiseEvent LinkGrabed(tcResult, (mcError = Nothing))
         End If
     End Sub

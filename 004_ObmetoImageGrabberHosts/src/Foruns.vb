@@ -32,7 +32,9 @@ Public Class Foruns
         lcBaseLink = ParseParentLink(tcParentLink)
         loStopwatch.Start()
 
+        Dim lnLine As Integer = 0
         For Each lcTemp In laSource
+            lnLine += 1
 
             If lcTemp.ToLower().Contains("topictitle") Then
 
@@ -66,7 +68,7 @@ Public Class Foruns
                 ' Throttles progress to at most one report per 300 ms of scanning.
                 If loStopwatch.ElapsedMilliseconds > 300 Then
                     loStopwatch.Stop()
-                    loSatus = SetStatus(MIG_Satus.MIG_StatusType.LinkLoaded, SharedClass.GetStringValue("doing_explore_search"), CInt(IIf(lnStart >= 0, lnStart, lnLines)), lnLines)
+                    loSatus = SetStatus(MIG_Satus.MIG_StatusType.LinkLoaded, SharedClass.GetStringValue("doing_explore_search"), lnLine, lnLines)
                     toBkw.ReportProgress(loSatus.Percent, loSatus)
                     loStopwatch.Reset()
                     loStopwatch.Start()
@@ -83,8 +85,8 @@ Public Class Foruns
     Private Shared Function ParseParentLink(tcParentLink As String) As String
         Dim lcProtocol As String, lcAux As String
 
-        lcProtocol = Left(tcParentLink.Trim(), 7)
-        lcAux = tcParentLink.Trim().Remove(0, 7)
+        lcProtocol = Left(tcParentLink.Trim(), tcParentLink.Trim().IndexOf("//") + 2)
+        lcAux = tcParentLink.Trim().Remove(0, lcProtocol.Length)
 
         Return lcProtocol & Left(lcAux, lcAux.IndexOf("/") + 1)
     End Function

@@ -33,7 +33,7 @@ Public Class HQIMG
 
     Public Shared Function GetLastLink(ByVal tcSource As String) As String
         Dim lcRet As String = Nothing
-        Dim o As Match = Regex.Match(tcSource, "(?<=img src=""/./)[^"",][0-9a-zA-Z#:\/\=\.\-_?%&+;]*[(.jpg)(.jpeg)(.bmp)(.png)(.tiff)(.tif)(.gif)](?="")", RegexOptions.IgnoreCase)
+        Dim o As Match = Regex.Match(tcSource, "(?<=img src=""/./)[^"",][0-9a-zA-Z#:\/\=\.\-_?%&+;]*(\.jpg|\.jpeg|\.bmp|\.png|\.tiff|\.tif|\.gif)(?="")", RegexOptions.IgnoreCase)
         If o.Success Then
             ' The matched path is relative, so it is rebuilt on the site root.
             lcRet = String.Format("http://hqimg.com/{0}", o.Value)

@@ -26,11 +26,10 @@ Public Class IMDB
                     If lnEnd > lnStart Then
                         lcProximaPagina = o.Value.Substring(lnStart + 1, lnEnd - lnStart - 1)
 
-                        ' Only one trailing character is treated as the page number. For
-                        ' example, "...?page=3" becomes "...?page=4". Other links get
-                        ' "?page=N" appended.
-                        If Left(tcCurrentLink, tcCurrentLink.Length - 1).ToLower.EndsWith("?page=") Then
-                            lcRet = Left(tcCurrentLink, tcCurrentLink.Length - 1) & lcProximaPagina
+                        ' A trailing page number is replaced. For example, "...?page=10"
+                        ' becomes "...?page=11". Other links get "?page=N" appended.
+                        If Regex.IsMatch(tcCurrentLink, "\?page=\d+$", RegexOptions.IgnoreCase) Then
+                            lcRet = Regex.Replace(tcCurrentLink, "(?<=\?page=)\d+$", lcProximaPagina, RegexOptions.IgnoreCase)
                         Else
                             lcRet = tcCurrentLink & String.Format("?page={0}", lcProximaPagina)
                         End If

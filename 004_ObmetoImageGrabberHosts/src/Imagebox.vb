@@ -8,9 +8,8 @@ Public Class Imagebox
         ' whole link is taken.
         Dim lcImageName As String = tcLink.Substring(tcLink.LastIndexOf("/") + 1, tcLink.Length - tcLink.LastIndexOf("/") - 1)
 
-        ' The name is placed into the pattern unescaped, so characters such as "." or "(" in
-        ' it act as regex syntax.
-        Dim o As Match = Regex.Match(tcSource, String.Format("(?<=img alt=""{0}"" class=""box"" id=""img"" onclick=""rs\(\)"" src="")[^""]*(?="")", lcImageName), RegexOptions.IgnoreCase)
+        ' The name is escaped, so characters such as "." or "(" in it match themselves.
+        Dim o As Match = Regex.Match(tcSource, String.Format("(?<=img alt=""{0}"" class=""box"" id=""img"" onclick=""rs\(\)"" src="")[^""]*(?="")", Regex.Escape(lcImageName)), RegexOptions.IgnoreCase)
         If o.Success Then
             ' Attribute values hold HTML entities, for example "&amp;" for "&".
             lcRet = HttpUtility.HtmlDecode(o.Value)
@@ -18,7 +17,7 @@ Public Class Imagebox
             ' As a fallback, the first src containing the name is used. The result is "" if
             ' there is none.
             lcImageName = Regex.Match(tcLink, "(?<=\/)[^\/]*$", RegexOptions.IgnoreCase).Value
-            lcRet = Regex.Match(tcSource, String.Format("(?<=src\="")[^""]*{0}[^""]*(?="")", lcImageName), RegexOptions.IgnoreCase).Value
+            lcRet = Regex.Match(tcSource, String.Format("(?<=src\="")[^""]*{0}[^""]*(?="")", Regex.Escape(lcImageName)), RegexOptions.IgnoreCase).Value
         End If
 
         Return lcRet

@@ -59,8 +59,9 @@ Public Class Imageshack
             ' landing on the first character of the URL.
             Dim lnStart As Integer = lcSource.IndexOf("og:image") + 19
             Dim lnEnd As Integer = lcSource.IndexOf("""", lnStart)
-            ' This rejects a missing closing quote (-1) and an empty value.
-            If lnEnd > lnStart Then
+            ' This rejects a page with no og:image (start 18), a missing closing quote (-1) and an
+            ' empty value.
+            If lnStart >= 19 And lnEnd > lnStart Then
                 lcRet = lcSource.Substring(lnStart, lnEnd - lnStart)
             End If
 

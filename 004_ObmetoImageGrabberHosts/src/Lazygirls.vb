@@ -50,11 +50,6 @@ Public Class Lazygirls
 
                     lcPicLink = Regex.Match(myStringWebResource, "(?<=onclick\=""fullsize.*""\s*src="")[^""]*(?="")", RegexOptions.IgnoreCase).Value
 
-                    If lcPicLink <> "" Then
-                        Dim myWebClient2 As New Obmeto.CommonLib.ExtendedWebClient(CInt(tnTimeout))
-                        myWebClient2.DownloadFile(lcPicLink, "c:\teste2.jpg")
-                    End If
-
                     Return Regex.Match(myStringWebResource, "(?<=onclick\=""fullsize.*""\s*src="")[^""]*(?="")", RegexOptions.IgnoreCase).Value
 
                 End If

@@ -13,6 +13,7 @@ Public Class Megapix
     Public Shared Function GetSource(ByVal tcLink As String, ByVal tnTimeOut As Long) As String
         lcLink = tcLink
         lnTimeOut = tnTimeOut
+        lcSource = Nothing
         Dim myThread As New Thread(AddressOf LoadWeb)
 
         ' WebBrowser needs an STA thread. Join blocks the caller until loading ends.
@@ -35,12 +36,12 @@ Public Class Megapix
         mySw.Start()
 
         ' Without DoEvents the message loop never runs and ReadyState never reaches Complete.
-        ' lnTimeOut is compared in milliseconds.
+        ' lnTimeOut is compared in milliseconds; past it, the source stays Nothing.
         While myBrowser.ReadyState <> WebBrowserReadyState.Complete
             Application.DoEvents()
 
             If mySw.ElapsedMilliseconds > lnTimeOut Then
-                Throw New Exception("Timeout expired")
+                Exit While
             End If
         End While
 

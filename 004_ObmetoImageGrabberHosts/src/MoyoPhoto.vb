@@ -8,7 +8,7 @@ Public Class MoyoPhoto
         If o.Success Then
             Return o.Value
         Else
-            Return """"
+            Return ""
         End If
     End Function
 

@@ -8,7 +8,7 @@ Public Class Muratozkent
         Dim o As Match = Regex.Match(tcSource, "(?<=<a href="")\/[^""]*(.jpg|.jpeg|.bmp|.png|.tif|.tiff)(?=&)", RegexOptions.IgnoreCase)
         Dim o2 As Match = Regex.Match(tcLink, "(?<=http:\/\/)[^\/]*(?=\/)", RegexOptions.IgnoreCase)
         If o.Success And o2.Success Then
-            Return String.Format("http://{0}/{1}", o2.Value, ReplaceSpecialChars(o.Value))
+            Return String.Format("http://{0}{1}", o2.Value, ReplaceSpecialChars(o.Value))
         Else
             Return ""
         End If

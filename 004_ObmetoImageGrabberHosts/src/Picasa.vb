@@ -62,7 +62,7 @@ Public Class Picasa
         Dim lcSource As String = Obmeto.CommonLib.HTTP.GetSource(tcLink, CInt(CDbl(tnTimeOut) * 1000))
         Try
             If lcSource <> Nothing Then
-                Dim loMatch As Match = Regex.Match(lcSource, String.Format("(?<=href=).*(?=/>)", tcName), RegexOptions.IgnoreCase)
+                Dim loMatch As Match = Regex.Match(lcSource, String.Format("(?<=href=)[^>]*{0}[^>]*(?=/>)", Regex.Escape(tcName)), RegexOptions.IgnoreCase)
                 If loMatch.Success Then
                     lcUrl = loMatch.Value.Replace("""", Nothing)
                     ' The second-to-last path segment is replaced by s2048, e.g. .../a/s800/p.jpg
@@ -113,7 +113,7 @@ Public Class Picasa
         ' The inserted line break stops the greedy .*, which does not cross line ends, at the end
         ' of each link.
         Dim lcNewSource As String = tcSource.Replace("</a></p></div>", String.Format("</a>{0}</div>", vbLf))
-        Dim loMC As MatchCollection = Regex.Matches(lcNewSource, String.Format("(?<=<a href=""{0}"">).*(?=</a>)", tcLink), RegexOptions.IgnoreCase)
+        Dim loMC As MatchCollection = Regex.Matches(lcNewSource, String.Format("(?<=<a href=""{0}"">).*(?=</a>)", Regex.Escape(tcLink)), RegexOptions.IgnoreCase)
         If loMC.Count > 0 Then
             ' The last match is used; its text is URL-decoded before the special characters are
             ' replaced.

@@ -131,8 +131,7 @@ Public Class ShareNX
 						lcReturn = lcBlah
 					End If
 				Catch Exception As Exception
-					' Returns without setting mcError, so a failure here keeps whatever
-					' mcError held before.
+					mcError = Exception.Message
 					Return Nothing
 				End Try
 			End If

@@ -56,7 +56,7 @@ Public Class Wallpaperswide
         Dim lcLinkFinal As String
 
 
-        loResMatches = Text.RegularExpressions.Regex.Matches(source, "href="".*"">\d+x\d+<\/a>", Text.RegularExpressions.RegexOptions.IgnoreCase)
+        loResMatches = Text.RegularExpressions.Regex.Matches(source, "href=""[^""]*"">\d+x\d+<\/a>", Text.RegularExpressions.RegexOptions.IgnoreCase)
         loMatch = (From item As Text.RegularExpressions.Match In loResMatches _
                   Where Text.RegularExpressions.Regex.Match(item.Value, String.Format(">{0}</a>", GetRes), Text.RegularExpressions.RegexOptions.IgnoreCase).Success _
                   Select item) _

@@ -249,7 +249,7 @@ Public Class Zimbio
     End Function
 
     Private Sub SetLastPage(ByVal tcMatch As Text.RegularExpressions.Match)
-        Dim loTemp As Match = System.Text.RegularExpressions.Regex.Match(tcMatch.Value, "(?<=Page=).*(?="">)", Text.RegularExpressions.RegexOptions.IgnoreCase)
+        Dim loTemp As Match = System.Text.RegularExpressions.Regex.Match(tcMatch.Value, "(?<=Page=)\d+", Text.RegularExpressions.RegexOptions.IgnoreCase)
         ' CInt throws when the last pager link has no numeric Page= value.
         mnLastPage = CInt(loTemp.Value)
     End Sub
@@ -340,9 +340,8 @@ Public Class Zimbio
     End Sub
 
     Private Sub loBkw_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles loBkw.RunWorkerCompleted
-        ' Reading e.Result rethrows any exception raised in DoWork. In that case Status stays
-        ' Browsing.
-        moListOfLinks = CType(e.Result, List(Of FrameLink))
+        ' After an exception in DoWork, ListOfLinks stays as Browse left it.
+        If e.Error Is Nothing Then moListOfLinks = CType(e.Result, List(Of FrameLink))
         mnStatus = ZIMBIO_STATUS.Stopped
     End Sub
 End Class
