@@ -308,7 +308,7 @@ Imports System.Runtime.Serialization.Formatters.Binary
             If mbAutotag <> value Then
                 mbAutotag = value
                 mbHasChanges = True
-                OnPropertyChanged("AutoTag")
+                OnPropertyChanged("Autotag")
             End If
         End Set
     End Property

@@ -313,6 +313,7 @@ Public Class Job
 
         If loProp.ShowScreenShot Then
             ' Timeout is in seconds and is multiplied to milliseconds, so 10 gives 10000.
+            If loWebpage IsNot Nothing Then loWebpage.Dispose()
             loWebpage = New Webpage(mcMainPage, loProp.Timeout * 1000)
             loWebpage.GetScreenshotAsync(New Size(51, 38))
         End If
@@ -783,6 +784,7 @@ Public Class Job
                     ' These hosts are always loaded through the Webpage path, whatever the IE
                     ' settings say.
                     lcSource = loWeb.GetSource(mcMainPage, loProp.Timeout * 1000)
+                    loWeb.Dispose()
                 ElseIf mcMainPage.ToLower.StartsWith("http://www.wikifeet.com") Then
                     lcSource = Hosts.Wikifeet.GetWholePage(mcMainPage, loProp.Timeout * 1000)
                 Else
@@ -993,6 +995,7 @@ Public Class Job
             If mcMainPage.StartsWith("http://www.facebook.com/") Or UseIE(tcLink) Then
                 loWeb = New Webpage(tcLink, loProp.Timeout * 1000)
                 lcSource = loWeb.GetSource(tcLink, loProp.Timeout * 1000)
+                loWeb.Dispose()
             Else
                 lcSource = GetSource2(tcLink, loProp.Timeout * 1000)
             End If
@@ -1084,6 +1087,7 @@ Public Class Job
             If mcMainPage.StartsWith("http://www.facebook.com/") Or UseIE(toLinkAndDescription.Link) Then
                 loWeb = New Webpage(toLinkAndDescription.Link, loProp.Timeout * 1000)
                 lcSource = loWeb.GetSource(toLinkAndDescription.Link, loProp.Timeout * 1000)
+                loWeb.Dispose()
             Else
                 lcSource = GetSource2(toLinkAndDescription.Link, loProp.Timeout * 1000)
             End If
@@ -1356,10 +1360,11 @@ Public Class Job
         lnBK = tcSource.IndexOf("<iframe class=")
         Using loFrame As New Hosts.Frames(loProp.Timeout * 1000)
             While lnBK >= 0
-                ' lnFinal lands one character past the closing tag ("</iframe>" is nine
-                ' characters). The next search starts from there, so each frame is checked only
-                ' once.
-                Dim lnFinal As Integer = tcSource.IndexOf("</iframe>", lnBK) + 10
+                ' lnFinal lands just past the closing tag ("</iframe>" is nine characters), or at
+                ' the end of a source with none. The next search starts from there, so each frame
+                ' is checked only once.
+                Dim lnFinal As Integer = tcSource.IndexOf("</iframe>", lnBK)
+                lnFinal = If(lnFinal < 0, tcSource.Length, lnFinal + 9)
 
                 If loFrame.Check(tcSource.Substring(lnBK, lnFinal - lnBK)) Then loResult.AddRange(loFrame.Links)
 
@@ -1592,7 +1597,7 @@ Public Class Job
                 RaiseEvent MainPageLoaded(mcKey, mcName, Not mnStatus = MIG_Status.WithError)
             ElseIf Action = MIG_Action.LoadThumbs Then
                 mnStatus = MIG_Status.Ready
-                mbThumbsLoaded = True
+                mbThumbsLoaded = e.Result
             End If
         Else
             mnStatus = MIG_Status.WithError
@@ -2017,6 +2022,7 @@ Public Class Job
 
                     If Not loResult.Value.ToLower.StartsWith("http") Then
                         lcPath = mcMainPage.Substring(0, mcMainPage.IndexOf(":") + 1)
+                        If Not loResult.Value.StartsWith("//") Then lcPath = GetDomain(mcMainPage, Not loResult.Value.StartsWith("/"))
                     End If
 
                     SetWebPageIcon(String.Format("{0}{1}", lcPath, loResult.Value))

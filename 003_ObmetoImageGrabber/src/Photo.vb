@@ -305,6 +305,8 @@ Imports System.Web
                       Dim loImage = Graphics.FromImage(loBitmap)
 
                       loImage.DrawImage(loBmp, CInt((96 - lnW) / 2), CInt((96 - lnH) / 2), lnW + 1, lnH + 1)
+                      loImage.Dispose()
+                      loBmp.Dispose()
 
                       moThumb = loBitmap
                   Else
@@ -857,6 +859,10 @@ Imports System.Web
           moThumb.Dispose()
           moThumb = Nothing
         End If
+
+        loTm.Dispose()
+        loHttp.Cancel()
+        loHttp.Dispose()
 
       End If
 

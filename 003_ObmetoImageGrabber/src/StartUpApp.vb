@@ -7,10 +7,10 @@ Public Class StartUpApp
 #Region " DLL Declarations"
 
     Private Declare Function SetForegroundWindow Lib "user32" _
-        (ByVal hwnd As Long) As Long
+        (ByVal hwnd As IntPtr) As Long
 
     Private Declare Function ShowWindow Lib "user32" _
-        (ByVal hwnd As Integer, ByVal nCmdShow As Integer) _
+        (ByVal hwnd As IntPtr, ByVal nCmdShow As Integer) _
         As Integer
 
 #End Region

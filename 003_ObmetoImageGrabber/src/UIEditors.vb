@@ -8,7 +8,8 @@ Public Class UIEditor_FolderBrowser
         Return UITypeEditorEditStyle.Modal
     End Function
     Public Overrides Function EditValue(context As System.ComponentModel.ITypeDescriptorContext, provider As System.IServiceProvider, value As Object) As Object
-        With New FolderBrowserDialog
+        Using loDialog As New FolderBrowserDialog
+        With loDialog
             .Description = context.PropertyDescriptor.DisplayName
             ' Comparing with = Nothing also matches an empty string, so an empty value opens at My
             ' Documents too.
@@ -21,6 +22,7 @@ Public Class UIEditor_FolderBrowser
             ' Cancelling leaves value as passed in, so the grid keeps its old path.
             If .ShowDialog = DialogResult.OK Then value = .SelectedPath
         End With
+        End Using
         Return value
     End Function
 End Class

@@ -363,6 +363,7 @@ Public Class frmImage
                 ObmetoMsgBox(loHttp.ErrorOcurred.Message, SharedClass.GetStringValue("preview_img"), _
                              SharedClass.GetStringValue("down_img_from") & loPhoto.Link _
                              & vbNewLine & vbNewLine & loHttp.ErrorOcurred.Message)
+                TestTempFile()
                 Me.Close()
 
                 Exit Sub

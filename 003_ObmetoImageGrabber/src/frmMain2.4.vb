@@ -491,12 +491,13 @@ Partial Public Class frmMain2
             For Each tItem As ListViewItem In lstImages.SelectedItems
                 lcCopied &= loMain.Jobs(treLinks.SelectedNode.Name).PhotoList(tItem.Index).Link & ";" & vbCrLf
             Next
-            Dim loTextEdit As New frmTextEdit
-            loTextEdit.TextEdit = lcCopied
-            If loTextEdit.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
-                loMain.Properties.IgnoreExpressions = loTextEdit.TextEdit.Replace(vbCrLf, " ")
-                loMain.Properties.Save()
-            End If
+            Using loTextEdit As New frmTextEdit
+                loTextEdit.TextEdit = lcCopied
+                If loTextEdit.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+                    loMain.Properties.IgnoreExpressions = loTextEdit.TextEdit.Replace(vbCrLf, " ")
+                    loMain.Properties.Save()
+                End If
+            End Using
             SharedClass.ObmetoParentForm = Me
         End If
     End Sub
@@ -658,7 +659,7 @@ Partial Public Class frmMain2
 
         UpdateLstAction()
 
-        Dim loFBD As New FolderBrowserDialog
+        Using loFBD As New FolderBrowserDialog
         With loFBD
             .Description = SharedClass.GetStringValue("sel_dest_folder")
             .SelectedPath = txtDestination.Text
@@ -668,6 +669,7 @@ Partial Public Class frmMain2
                 loMain.Jobs(treLinks.SelectedNode.Name).Destination = txtDestination.Text
             End If
         End With
+        End Using
     End Sub
 
 
