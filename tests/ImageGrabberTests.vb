@@ -54,9 +54,7 @@ Public Class ImageGrabberTests
     <Fact>
     Public Sub SavedName_RenamedWithoutExtension_AndShortenedPastTheLimit()
         Using loServer As New TestWebServer, loWindow As New MainWindow
-            loServer.Add("/gallery.html", Gallery)
-            loWindow.Form.txtLink.Text = loServer.Root & "gallery.html"
-            loWindow.Form.btnAddLink.PerformClick()
+            MainWindowTests.AddGallery(loServer, loWindow)
             Dim loJob As Job = loWindow.Jobs.Single
             Dim lfRename = Function(tcPath As String) GetType(Main).InvokeMember("Rename", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.InvokeMethod, Nothing, loWindow.Main, {tcPath, loJob.Key})
 
@@ -71,9 +69,7 @@ Public Class ImageGrabberTests
     <Fact>
     Public Sub JobList_KeepsAnAssignedJob_AndSavesNoExploratorySearch()
         Using loServer As New TestWebServer, loWindow As New MainWindow
-            loServer.Add("/gallery.html", Gallery)
-            loWindow.Form.txtLink.Text = loServer.Root & "gallery.html"
-            loWindow.Form.btnAddLink.PerformClick()
+            MainWindowTests.AddGallery(loServer, loWindow)
             Dim loJob As Job = loWindow.Jobs.Single
             loJob.DoExploratory = True
             Assert.False(New TempJob(loJob).DoExploratory)

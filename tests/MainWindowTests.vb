@@ -21,7 +21,7 @@ Public Class MainWindowTests
         Return Until(Function() toWindow.Jobs.Count = tnCount AndAlso toWindow.Jobs.All(Function(J) J.Status = Job.MIG_Status.Ready))
     End Function
 
-    Private Shared Sub AddGallery(ByVal toServer As TestWebServer, ByVal toWindow As MainWindow)
+    Friend Shared Sub AddGallery(ByVal toServer As TestWebServer, ByVal toWindow As MainWindow)
         toWindow.Form.txtLink.Text = Serve(toServer) & "gallery.html"
         toWindow.Form.btnAddLink.PerformClick()
         Assert.True(Loaded(toWindow, 1))
