@@ -364,15 +364,14 @@ Public Class AppSettings
     Public Sub CheckForUpdates(ByVal tlHide As Boolean, ByVal tnLanguageCode As Integer)
         ' Arguments are the quoted settings path, the language code and visible or hide, e.g.
         ' "C:\App\AppSettings.msf" 2 hide. The quotes keep a path with spaces as one argument.
-        Dim CMd As String
-        CMd = " visible"
+        Dim lcMode As String = " visible"
         If tlHide Then
-            CMd = " hide"
+            lcMode = " hide"
         End If
-        Using Pr As New Process
-            With Pr
+        Using loProcess As New Process
+            With loProcess
                 .StartInfo.FileName = "Obmeto.SoftwareUpdater.exe"
-                .StartInfo.Arguments = """" & FileName & """ " & tnLanguageCode & CMd
+                .StartInfo.Arguments = """" & FileName & """ " & tnLanguageCode & lcMode
                 .Start()
             End With
         End Using

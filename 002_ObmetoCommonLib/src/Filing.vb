@@ -48,8 +48,8 @@ Public Class Filing
         Dim loMemStream = New System.IO.MemoryStream
         Try
             If tlXml Then
-                Dim x As New System.Xml.Serialization.XmlSerializer(toObject.GetType)
-                x.Serialize(loMemStream, toObject)
+                Dim loSerializer As New System.Xml.Serialization.XmlSerializer(toObject.GetType)
+                loSerializer.Serialize(loMemStream, toObject)
             Else
                 formatter.Serialize(loMemStream, toObject)
             End If
@@ -62,9 +62,8 @@ Public Class Filing
 
     Public Sub HideDirectory(tcPath As String)
         'hide folder/directory
-        Dim di As System.IO.DirectoryInfo
-        di = New System.IO.DirectoryInfo(tcPath)
-        di.Attributes = di.Attributes Or System.IO.FileAttributes.Hidden
+        Dim loDirectory As New System.IO.DirectoryInfo(tcPath)
+        loDirectory.Attributes = loDirectory.Attributes Or System.IO.FileAttributes.Hidden
     End Sub
 
     ''' <summary>Returns a stream for reading the specified file.</summary>
@@ -120,21 +119,21 @@ Public Class Filing
 
     Public Function MergeFiles(tcOriginal As String, tcDestination As String) As Integer
         Dim lnFileLen As Integer = -1
-        Dim FS1 As New System.IO.FileStream(tcOriginal, IO.FileMode.Open, IO.FileAccess.Read)
-        Dim fs2 As System.IO.FileStream = Nothing
+        Dim loOriginal As New System.IO.FileStream(tcOriginal, IO.FileMode.Open, IO.FileAccess.Read)
+        Dim loDestination As System.IO.FileStream = Nothing
         Try
-            fs2 = New System.IO.FileStream(tcDestination, IO.FileMode.OpenOrCreate, IO.FileAccess.ReadWrite)
-            lnFileLen = FS1.Length
+            loDestination = New System.IO.FileStream(tcDestination, IO.FileMode.OpenOrCreate, IO.FileAccess.ReadWrite)
+            lnFileLen = loOriginal.Length
             Dim bytes(lnFileLen - 1) As Byte
-            FS1.Read(bytes, 0, lnFileLen)
-            fs2.Position = fs2.Length
-            fs2.Write(bytes, 0, lnFileLen)
+            loOriginal.Read(bytes, 0, lnFileLen)
+            loDestination.Position = loDestination.Length
+            loDestination.Write(bytes, 0, lnFileLen)
         Catch ex As Exception
             lnFileLen = -1
             ObmetoMsgBox(ex)
         Finally
-            FS1.Close()
-            If fs2 IsNot Nothing Then fs2.Close()
+            loOriginal.Close()
+            If loDestination IsNot Nothing Then loDestination.Close()
         End Try
 
         Return lnFileLen
@@ -143,16 +142,16 @@ Public Class Filing
 
     Public Function MergeFiles(tcOriginal As String, tcDestination As String, ByRef tnStart As Long, ByRef tnLenght As Long) As Boolean
         Dim llRet As Boolean = False
-        Dim FS1 As New System.IO.FileStream(tcOriginal, IO.FileMode.Open, IO.FileAccess.Read)
-        Dim fs2 As System.IO.FileStream = Nothing
+        Dim loOriginal As New System.IO.FileStream(tcOriginal, IO.FileMode.Open, IO.FileAccess.Read)
+        Dim loDestination As System.IO.FileStream = Nothing
         Try
-            fs2 = New System.IO.FileStream(tcDestination, IO.FileMode.OpenOrCreate, IO.FileAccess.ReadWrite)
-            Dim lnLenght As Long = FS1.Length
+            loDestination = New System.IO.FileStream(tcDestination, IO.FileMode.OpenOrCreate, IO.FileAccess.ReadWrite)
+            Dim lnLenght As Long = loOriginal.Length
             Dim bytes(lnLenght - 1) As Byte
-            FS1.Read(bytes, 0, lnLenght)
-            Dim lnLen As Long = fs2.Length
-            fs2.Position = lnLen
-            fs2.Write(bytes, 0, lnLenght)
+            loOriginal.Read(bytes, 0, lnLenght)
+            Dim lnLen As Long = loDestination.Length
+            loDestination.Position = lnLen
+            loDestination.Write(bytes, 0, lnLenght)
             tnStart = lnLen
             tnLenght = lnLenght
             llRet = True
@@ -160,8 +159,8 @@ Public Class Filing
             llRet = False
             ObmetoMsgBox(ex)
         Finally
-            FS1.Close()
-            If fs2 IsNot Nothing Then fs2.Close()
+            loOriginal.Close()
+            If loDestination IsNot Nothing Then loDestination.Close()
         End Try
 
         Return llRet
@@ -170,11 +169,11 @@ Public Class Filing
 
     Public Function MergeFiles(tcOriginal As String, ByRef tfsDestination As System.IO.FileStream, ByRef tnStart As Long, ByRef tnLenght As Long) As Boolean
         Dim llRet As Boolean = False
-        Dim FS1 As New System.IO.FileStream(tcOriginal, IO.FileMode.Open, IO.FileAccess.Read)
+        Dim loOriginal As New System.IO.FileStream(tcOriginal, IO.FileMode.Open, IO.FileAccess.Read)
         Try
-            Dim lnLenght As Long = FS1.Length
+            Dim lnLenght As Long = loOriginal.Length
             Dim bytes(lnLenght - 1) As Byte
-            FS1.Read(bytes, 0, lnLenght)
+            loOriginal.Read(bytes, 0, lnLenght)
             Dim lnLen As Long = tfsDestination.Length
             tfsDestination.Position = lnLen
             tfsDestination.Write(bytes, 0, lnLenght)
@@ -185,7 +184,7 @@ Public Class Filing
             llRet = False
             ObmetoMsgBox(ex)
         Finally
-            FS1.Close()
+            loOriginal.Close()
         End Try
 
         Return llRet
@@ -194,7 +193,6 @@ Public Class Filing
 
     Public Function CloneObject(toObject As Object) As Object
         Dim ms As New System.IO.MemoryStream
-        ' formatter is of type BinaryFormatter
         formatter.Serialize(ms, toObject)
         ms.Position = 0
         Return formatter.Deserialize(ms)
@@ -226,19 +224,14 @@ Public Class Filing
 
         Try
 
-            Dim lcXml As String = Nothing
+            Dim loMemStream As New System.IO.MemoryStream()
+            Dim loSerializer As New System.Xml.Serialization.XmlSerializer(toObject.GetType)
 
-            Dim ms = New System.IO.MemoryStream()
-            Dim x As New System.Xml.Serialization.XmlSerializer(toObject.GetType)
+            Dim loWriter As New System.Xml.XmlTextWriter(loMemStream, System.Text.Encoding.UTF8)
 
-            Dim streamWriter As New System.Xml.XmlTextWriter(ms, System.Text.Encoding.UTF8)
-
-            x.Serialize(streamWriter, toObject)
-            ms = streamWriter.BaseStream
-            Dim encoding As New System.Text.UTF8Encoding
-            lcXml = encoding.GetString(ms.ToArray())
-
-            lcRet = lcXml.Remove(0, 1)
+            loSerializer.Serialize(loWriter, toObject)
+            ' The first character is the UTF-8 byte order mark.
+            lcRet = System.Text.Encoding.UTF8.GetString(loMemStream.ToArray()).Remove(0, 1)
 
         Catch ex As Exception
             lcRet = Nothing
@@ -251,13 +244,12 @@ Public Class Filing
     Public Function LoadXML(tcXML As String, toObject As Object, tlUseString As Boolean) As Object
 
         Dim lxRet As Object
-        Dim loReader As System.IO.StringReader = New System.IO.StringReader(tcXML)
-        Dim x As System.Xml.Serialization.XmlSerializer = New System.Xml.Serialization.XmlSerializer(toObject.GetType)
+        Dim loReader As New System.IO.StringReader(tcXML)
+        Dim loSerializer As New System.Xml.Serialization.XmlSerializer(toObject.GetType)
 
         Dim reader As System.Xml.XmlReader = New System.Xml.XmlTextReader(loReader)
         Try
-            toObject = x.Deserialize(reader)
-            lxRet = toObject
+            lxRet = loSerializer.Deserialize(reader)
         Catch ex As Exception
             lxRet = Nothing
         Finally

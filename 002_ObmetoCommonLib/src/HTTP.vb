@@ -136,9 +136,6 @@ Public Class HTTP
 
         mnTimeout = 10000
 
-
-        Me.Tries = 5
-
     End Sub
 
     Public Sub New(ByVal tcDomain As String, ByVal tcUser As String, ByVal tcPassword As String)
@@ -169,8 +166,6 @@ Public Class HTTP
         Password = tcPassword
 
         mnTimeout = 10000
-
-        Me.Tries = 5
 
     End Sub
 
@@ -234,8 +229,8 @@ Public Class HTTP
 
         Dim tcDescription As String = SharedClass.GetStringValue("conn_u")
 
-        Dim Len As Long = -1
-        Dim tmp, tmp2 As Integer
+        Dim lnLength As Long = -1
+        Dim lnTriesLeft, lnAttempt As Integer
         Dim response As System.Net.HttpWebResponse = Nothing
         Dim request As System.Net.HttpWebRequest = Nothing
 
@@ -248,10 +243,10 @@ Public Class HTTP
 
         ' Tries is the total number of attempts, not the number of extra retries. With 5, the
         ' fifth failure is the one that gets reported. There is no pause between attempts.
-        tmp = Tries
-        tmp2 = 0
+        lnTriesLeft = Tries
+        lnAttempt = 0
 
-        While tmp > 0
+        While lnTriesLeft > 0
             Try
 
                 ' Truque para conseguir fazer download de links com URLs longas
@@ -275,18 +270,18 @@ Public Class HTTP
                 End If
                 ' Fim do truque
 
-                tmp2 += 1
+                lnAttempt += 1
 
                 If Not ((lbIsAsync)) Then
 
                     ' The attempt number appears from the second try on, e.g. "(2)...".
-                    RaiseEvent DownloadStatusUpdated(0, tcDescription & IIf(tmp2 > 1, " (" & CStr(tmp2) & ")...", "..."))
+                    RaiseEvent DownloadStatusUpdated(0, tcDescription & IIf(lnAttempt > 1, " (" & CStr(lnAttempt) & ")...", "..."))
 
                 Else
 
                     ' Progress is routed through the worker so handlers run on the thread that
                     ' started it, not on the download thread.
-                    loBkw.ReportProgress(0, tcDescription & IIf(tmp2 > 1, " (" & CStr(tmp2) & ")...", "..."))
+                    loBkw.ReportProgress(0, tcDescription & IIf(lnAttempt > 1, " (" & CStr(lnAttempt) & ")...", "..."))
 
                 End If
 
@@ -311,17 +306,17 @@ Public Class HTTP
                 response = request.GetResponse()
 
                 ' HttpWebResponse reports -1 when the server sends no Content-Length.
-                Len = response.ContentLength
+                lnLength = response.ContentLength
                 response.Close()
 
                 Exit While
 
-            Catch Sem As Exception
+            Catch ex As Exception
 
 
-                If (tmp > 1) Then
+                If (lnTriesLeft > 1) Then
 
-                    tmp -= 1
+                    lnTriesLeft -= 1
 
                 Else
                     If Not (lbIsAsync) Then mnStatus = HTTP_Status.Ready
@@ -329,7 +324,7 @@ Public Class HTTP
                     ' Otherwise it is kept in ErrorOcurred and reported through the event.
                     If Not (tbAsync) Then
 
-                        SharedClass.ObmetoMsgBox(Sem)
+                        SharedClass.ObmetoMsgBox(ex)
 
                         GetRemoteFileLength = -1
 
@@ -337,7 +332,7 @@ Public Class HTTP
 
                     Else
 
-                        moError = Sem
+                        moError = ex
 
                         RaiseEvent LengthRetrived(tcRemoteAddress, -1)
 
@@ -355,11 +350,11 @@ Public Class HTTP
 
         If tbAsync Then
 
-            RaiseEvent LengthRetrived(tcRemoteAddress, Len)
+            RaiseEvent LengthRetrived(tcRemoteAddress, lnLength)
 
         Else
 
-            GetRemoteFileLength = Len
+            GetRemoteFileLength = lnLength
 
         End If
 
@@ -371,7 +366,7 @@ Public Class HTTP
 
         Dim tcDescription As String = SharedClass.GetStringValue("conn_u")
         Dim llSuccess As Boolean
-        Dim tmp, tmp2 As Integer
+        Dim lnTriesLeft, lnAttempt As Integer
         Dim response As System.Net.HttpWebResponse = Nothing
         Dim request As System.Net.HttpWebRequest = Nothing
         Dim lcRealPath As String
@@ -384,10 +379,10 @@ Public Class HTTP
 
         lcRealPath = tcLocalPath
 
-        tmp = Tries
-        tmp2 = 0
+        lnTriesLeft = Tries
+        lnAttempt = 0
 
-        While tmp > 0
+        While lnTriesLeft > 0
 
             Try
                 ' Cancel is checked before each attempt. A cancelled run jumps straight to cleanup
@@ -412,17 +407,17 @@ Public Class HTTP
                 End If
                 ' Fim do truque
 
-                tmp2 += 1
+                lnAttempt += 1
 
                 If Not (lbCancel) Then
 
                     If Not ((lbIsAsync)) Then
 
-                        RaiseEvent DownloadStatusUpdated(0, tcDescription & IIf(tmp2 > 1, " (" & CStr(tmp2) & ")...", "..."))
+                        RaiseEvent DownloadStatusUpdated(0, tcDescription & IIf(lnAttempt > 1, " (" & CStr(lnAttempt) & ")...", "..."))
 
                     Else
 
-                        loBkw.ReportProgress(0, tcDescription & IIf(tmp2 > 1, " (" & CStr(tmp2) & ")...", "..."))
+                        loBkw.ReportProgress(0, tcDescription & IIf(lnAttempt > 1, " (" & CStr(lnAttempt) & ")...", "..."))
 
                     End If
 
@@ -459,20 +454,20 @@ Public Class HTTP
 
                 Exit While
 
-            Catch Sem As Exception
-                If (tmp > 1) Then
+            Catch ex As Exception
+                If (lnTriesLeft > 1) Then
 
-                    tmp -= 1
+                    lnTriesLeft -= 1
 
                 Else
 
                     If Not (tbAsync) Then
 
-                        SharedClass.ObmetoMsgBox(Sem)
+                        SharedClass.ObmetoMsgBox(ex)
 
                     Else
 
-                        moError = Sem
+                        moError = ex
 
                     End If
 
@@ -491,7 +486,7 @@ Saida:
             ' FileMode.Create truncates an existing file. The file is only opened once a response
             ' has been obtained.
             Dim fst As System.IO.FileStream = Nothing
-            Dim cur As Long = 0
+            Dim lnBytesSinceReport As Long = 0
 
             Try
 
@@ -520,7 +515,7 @@ Saida:
                 ' No Range header is sent, so the bytes before StartByte are read from the stream
                 ' and thrown away. mnCurrentByte counts only the bytes after StartByte.
                 If Me.StartByte > 0 Then
-                    For tmp = 0 To (Me.StartByte - 1)
+                    For lnSkipped As Long = 0 To Me.StartByte - 1
                         response.GetResponseStream.ReadByte()
                     Next
                 End If
@@ -542,19 +537,19 @@ Saida:
 
                     ' A VB array bound is the upper index, so this holds lnBuffer+1 bytes. Read
                     ' only fills up to lnBuffer of them.
-                    Dim by(lnBuffer) As Byte
-                    Dim temp As Integer = response.GetResponseStream.Read(by, 0, lnBuffer)
+                    Dim laBuffer(lnBuffer) As Byte
+                    Dim lnRead As Integer = response.GetResponseStream.Read(laBuffer, 0, lnBuffer)
 
 
-                    mnCurrentByte += temp
-                    cur += temp
+                    mnCurrentByte += lnRead
+                    lnBytesSinceReport += lnRead
 
 
                     ' A zero-byte read means the end of the stream. On cancel, the chunk just read
                     ' is not written.
-                    If ((temp = 0) Or lbCancel) Then Exit Do
+                    If ((lnRead = 0) Or lbCancel) Then Exit Do
 
-                    fst.Write(by, 0, temp)
+                    fst.Write(laBuffer, 0, lnRead)
 
                     If isLastStep Then Exit Do
 
@@ -569,13 +564,10 @@ Saida:
                             ' Example: 1,536,000 bytes in 1.5 s is 1500 KB / 1.5 s = 1000 KB/s. In
                             ' blocking mode only the percentage is reported and Speed is not
                             ' updated.
-                            Dim tempVar As Double = (sw.ElapsedMilliseconds / 1000)
-                            Dim temp2 As Double = (cur / 1024)
-                            Dim temp3 As Integer = temp2 / tempVar
-                            Dim lcText As String = String.Format("{0} KB/s", temp3.ToString())
-                            mnSpeed = temp3
-                            loBkw.ReportProgress(GetPercentStatus, lcText)
-                            cur = 0
+                            Dim lnKBPerSecond As Integer = (lnBytesSinceReport / 1024) / (sw.ElapsedMilliseconds / 1000)
+                            mnSpeed = lnKBPerSecond
+                            loBkw.ReportProgress(GetPercentStatus, String.Format("{0} KB/s", lnKBPerSecond))
+                            lnBytesSinceReport = 0
                         Else
                             RaiseEvent DownloadStatusUpdated(GetPercentStatus, Nothing)
                         End If
@@ -588,12 +580,12 @@ Saida:
 
                 llSuccess = True
 
-            Catch Sem As Exception
+            Catch ex As Exception
 
                 If Not (tbAsync) Then
-                    SharedClass.ObmetoMsgBox(Sem)
+                    SharedClass.ObmetoMsgBox(ex)
                 Else
-                    moError = Sem
+                    moError = ex
                 End If
 
 
@@ -607,7 +599,7 @@ Saida:
                     If fst IsNot Nothing Then fst.Close()
                     response.GetResponseStream.Close()
 
-                Catch Sem As Exception
+                Catch ex As Exception
 
                 End Try
 
@@ -708,11 +700,8 @@ Fim:
 
             webResponse.Close()
         Finally
-            If Not (webResponse Is Nothing) Then DirectCast(webResponse, IDisposable).Dispose()
+            If Not (webResponse Is Nothing) Then webResponse.Dispose()
         End Try
-
-
-        webRequest = Nothing
 
     End Function
 
@@ -754,11 +743,8 @@ Fim:
 
             webResponse.Close()
         Finally
-            If Not (webResponse Is Nothing) Then DirectCast(webResponse, IDisposable).Dispose()
+            If Not (webResponse Is Nothing) Then webResponse.Dispose()
         End Try
-
-
-        webRequest = Nothing
 
     End Function
 
@@ -797,11 +783,8 @@ Fim:
 
             webResponse.Close()
         Finally
-            If Not (webResponse Is Nothing) Then DirectCast(webResponse, IDisposable).Dispose()
+            If Not (webResponse Is Nothing) Then webResponse.Dispose()
         End Try
-
-
-        webRequest = Nothing
 
     End Function
 

@@ -88,8 +88,8 @@ Public Module SharedClass
         SetTextOf(toMenu)
     End Sub
 
-    Private Function Translated(ByVal tcValue As Object) As String
-        If TypeOf tcValue Is String AndAlso CStr(tcValue).StartsWith("#") Then Return GetStringValue(CStr(tcValue).Substring(1))
+    Private Function Translated(ByVal toValue As Object) As String
+        If TypeOf toValue Is String AndAlso CStr(toValue).StartsWith("#") Then Return GetStringValue(CStr(toValue).Substring(1))
         Return Nothing
     End Function
 

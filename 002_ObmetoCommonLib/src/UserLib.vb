@@ -30,15 +30,13 @@ Public Class UserLib
 
     ' Begins the impersonation of a network user.
     Public Sub Impersonate(ByVal tcDomain As String, ByVal tcUser As String, ByVal tcPassword As String)
-      Dim loFactory As IntPtr = New IntPtr(0)
-      Dim loDomain As String = tcDomain
       Dim loResult As Boolean
 
         ' Cleared first so that a value left from an earlier call is never mistaken for this
         ' logon's token.
         tokenHandle = IntPtr.Zero
         '-- Call logon User passing username, domain and password
-        loResult = LogonUser(tcUser, loDomain, tcPassword, 2, 0, tokenHandle)
+        loResult = LogonUser(tcUser, tcDomain, tcPassword, 2, 0, tokenHandle)
 
         If Not loResult Then
         ' Read straight after LogonUser, which is declared with SetLastError, so the code belongs

@@ -251,7 +251,7 @@ Public Class Main
                         loPropJobName.Value = loEnc.GetBytes(moJobs(tcKey).JobName)
                     Else
                         ' Create "title" property
-                        loPropJobName = loImgF.NewImagePorpertyItem(270, 2, moJobs(tcKey).JobName.Length + 1, loEnc.GetBytes(moJobs(tcKey).JobName))
+                        loPropJobName = loImgF.NewImagePropertyItem(270, 2, moJobs(tcKey).JobName.Length + 1, loEnc.GetBytes(moJobs(tcKey).JobName))
                     End If
                     loImg.SetPropertyItem(loPropJobName)
 
@@ -264,7 +264,7 @@ Public Class Main
                         loPropTag.Value = loEnc.GetBytes(moJobs(tcKey).Tag)
                     Else
                         ' Create "tag" property
-                        loPropTag = loImgF.NewImagePorpertyItem(37510, 2, moJobs(tcKey).Tag.Length, loEnc.GetBytes(moJobs(tcKey).Tag))
+                        loPropTag = loImgF.NewImagePropertyItem(37510, 2, moJobs(tcKey).Tag.Length, loEnc.GetBytes(moJobs(tcKey).Tag))
                     End If
                     loImg.SetPropertyItem(loPropTag)
 
