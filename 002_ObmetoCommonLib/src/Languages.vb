@@ -84,16 +84,16 @@ Public Class Languages
     ''' <summary>
     ''' Returns the String for a language code/text value or Strings("String_Tag") for the selected language
     ''' </summary>
-    ''' <param name="tcLanguageCode">the Language code</param>
+    ''' <param name="tnLanguageCode">the Language code</param>
     ''' <param name="tcTag">Desired String Tag</param>
     ''' <remarks></remarks>
-    Public Function GetValue(ByVal tcLanguageCode As Integer, ByVal tcTag As String) As String
+    Public Function GetValue(ByVal tnLanguageCode As Integer, ByVal tcTag As String) As String
         ' Returned when no language has this code: indexing the empty match list throws, the
         ' message box is shown and the call still returns "ERROR".
         Dim lcValue As String = "ERROR"
         Try
             ' When several languages share a code, the first one in list order wins.
-            Dim loSelected = (From o In Me Where o.Code = tcLanguageCode).ToList
+            Dim loSelected = (From o In Me Where o.Code = tnLanguageCode).ToList
             lcValue = loSelected(0).Strings.GetValue(tcTag)
         Catch ex As Exception
             ObmetoMsgBox(ex)
@@ -251,12 +251,10 @@ Public Class LanguageStrings
         ' an empty tcText matches every entry. Every entry must have Text set, or ToLower
         ' throws.
         Dim loSelected = (From o In Me Where o.Text.ToLower Like "*" & tcText.ToLower & "*").ToList
-        Dim loResult As LanguageStrings
-        loResult = New LanguageStrings
+        Dim loResult As New LanguageStrings
         ' The result holds the same LanguageString objects, not copies, so edits made through
         ' it change this list.
-        loSelected.ForEach(
-            New Action(Of LanguageString)(Sub(L) loResult.Add(L)))
+        loSelected.ForEach(Sub(L) loResult.Add(L))
         Return loResult
     End Function
     ''' <summary>
