@@ -169,7 +169,7 @@ Public MustInherit Class Base
 	Friend Shared Function GetSource3(ByVal tcUrl As String) As String
 		
 		Dim loRequest As HttpWebRequest = WebRequest.Create(tcUrl)
-		Dim result As String
+		Dim lcResult As String
 		
 		' 10000 ms, the limit for GetResponse.
 		loRequest.Timeout = 10000
@@ -180,7 +180,7 @@ Public MustInherit Class Base
 				
 				Using loReader As New IO.StreamReader(loStream)
 					
-					result = loReader.ReadToEnd
+					lcResult = loReader.ReadToEnd
 					
 				End Using
 				
@@ -190,7 +190,7 @@ Public MustInherit Class Base
 			
 		End Using
 		
-		Return result
+		Return lcResult
 		
 	End Function
 	

@@ -18,10 +18,10 @@ Public Class Foruns
     ''' </summary>
     Public Shared Function DoExloratorySearch(tcParentLink As String, ByRef toBkw As System.ComponentModel.BackgroundWorker) As List(Of LinkAndDescription)
         Dim lcBaseLink As String, lnStart As Integer, lnEnd As Integer, loLinks As List(Of LinkAndDescription), laSource() As String, lnLines As Integer, loStopwatch As New Stopwatch
-        Dim lcMainLink As String, lcTemp As String, lcDescription As String, loObj As LinkAndDescription, loSatus As New MIG_Satus()
+        Dim lcMainLink As String, lcTemp As String, lcDescription As String, loObj As LinkAndDescription, loStatus As New MIG_Satus()
 
-        loSatus = SetStatus(MIG_Satus.MIG_StatusType.LinkLoaded, SharedClass.GetStringValue("doing_explore_search"), 0, 0)
-        toBkw.ReportProgress(loSatus.Percent, loSatus)
+        loStatus = SetStatus(MIG_Satus.MIG_StatusType.LinkLoaded, SharedClass.GetStringValue("doing_explore_search"), 0, 0)
+        toBkw.ReportProgress(loStatus.Percent, loStatus)
 
         loLinks = New List(Of LinkAndDescription)
 
@@ -68,8 +68,8 @@ Public Class Foruns
                 ' Throttles progress to at most one report per 300 ms of scanning.
                 If loStopwatch.ElapsedMilliseconds > 300 Then
                     loStopwatch.Stop()
-                    loSatus = SetStatus(MIG_Satus.MIG_StatusType.LinkLoaded, SharedClass.GetStringValue("doing_explore_search"), lnLine, lnLines)
-                    toBkw.ReportProgress(loSatus.Percent, loSatus)
+                    loStatus = SetStatus(MIG_Satus.MIG_StatusType.LinkLoaded, SharedClass.GetStringValue("doing_explore_search"), lnLine, lnLines)
+                    toBkw.ReportProgress(loStatus.Percent, loStatus)
                     loStopwatch.Reset()
                     loStopwatch.Start()
                 End If

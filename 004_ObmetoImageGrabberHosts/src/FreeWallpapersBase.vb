@@ -11,12 +11,12 @@ Public Class FreeWallpapersBase
     ''' the page already loaded.
     ''' </summary>
     Public Shared Function GetNextPage(tcSource As String, tcMainPage As String) As String
-        Dim laMach As MatchCollection, lcString As String
+        Dim laMatch As MatchCollection, lcString As String
 
-        laMach = Regex.Matches(tcSource, "(?<=href="")[^""]*(?="">next</a>)", RegexOptions.IgnoreCase)
+        laMatch = Regex.Matches(tcSource, "(?<=href="")[^""]*(?="">next</a>)", RegexOptions.IgnoreCase)
 
-        If laMach.Count > 0 Then
-            lcString = laMach.Item(0).Value
+        If laMatch.Count > 0 Then
+            lcString = laMatch.Item(0).Value
 
             If Not tcMainPage.ToLower.Trim.EndsWith(lcString.ToLower.Trim) Then
 

@@ -29,13 +29,10 @@ Partial Public Class Others
     End Sub
 
     Private Sub loBkw_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles loBkw.DoWork
-        Dim tcLink As String
-        Dim tnTimeout As Integer
-        Dim tlGetTiff As Boolean
-        tcLink = CType(e.Argument(0), String)
-        tnTimeout = CType(e.Argument(1), Integer)
-        tlGetTiff = CType(e.Argument(2), Boolean)
-        e.Result = GrabLink(tcLink, tnTimeout, tlGetTiff)
+        Dim lcLink As String = e.Argument(0)
+        Dim lnTimeout As Integer = e.Argument(1)
+        Dim llGetTiff As Boolean = e.Argument(2)
+        e.Result = GrabLink(lcLink, lnTimeout, llGetTiff)
     End Sub
 
 #End Region

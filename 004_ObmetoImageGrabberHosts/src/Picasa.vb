@@ -30,16 +30,13 @@ Public Class Picasa
     End Sub
 
     Private Sub loBkw_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles loBkw.DoWork
-        Dim tcLink As String
-        Dim tcName As String
-        Dim tnTimeout As Integer
-        tcLink = CType(e.Argument(0), String)
-        tcName = CType(e.Argument(1), String)
-        tnTimeout = CType(e.Argument(2), Integer)
+        Dim lcLink As String = e.Argument(0)
+        Dim lcName As String = e.Argument(1)
+        Dim lnTimeout As Integer = e.Argument(2)
         ' Cleared because GrabLink reports no_img only when mcError is still empty, so an error
         ' left from an earlier run would hide it.
         Me.mcError = Nothing
-        e.Result = Me.GrabLink(tcLink, tcName, tnTimeout)
+        e.Result = Me.GrabLink(lcLink, lcName, lnTimeout)
     End Sub
 
 #End Region

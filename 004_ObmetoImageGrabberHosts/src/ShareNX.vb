@@ -101,7 +101,7 @@ Public Class ShareNX
 			If lcImgLink <> Nothing Then
 				'Complement String
 				Try
-					Dim lcBlah As String
+					Dim lcImagePath As String
 					Dim lnPosition As Integer
 					Dim i As Integer
 					' Uses a fixed 5000 ms timeout, not tnTimeout.
@@ -119,19 +119,19 @@ Public Class ShareNX
 					Next
 					If lnPosition > 0 Then
 						Dim lcChar As String = Nothing
-						lcBlah = Nothing
+						lcImagePath = Nothing
 						Do While lcChar <> Chr(34)
 							lcChar = lcContents.Substring(lnPosition, 1)
 							If lcChar <> Chr(34) Then
-								lcBlah = lcChar + lcBlah
+								lcImagePath = lcChar + lcImagePath
 								lnPosition -= 1
 							End If
 						Loop
-						lcBlah = lcBlah & lcArray(i).Replace(".", Nothing)
-						lcReturn = lcBlah
+						lcImagePath = lcImagePath & lcArray(i).Replace(".", Nothing)
+						lcReturn = lcImagePath
 					End If
-				Catch Exception As Exception
-					mcError = Exception.Message
+				Catch ex As Exception
+					mcError = ex.Message
 					Return Nothing
 				End Try
 			End If
@@ -140,9 +140,9 @@ Public Class ShareNX
 			If lcReturn = Nothing Then
 				mcError = GetStringValue("no_img")
 			End If
-		Catch Exception As Exception
+		Catch ex As Exception
 			lcReturn = Nothing
-			mcError = Exception.Message
+			mcError = ex.Message
 		End Try
 		Return lcReturn
 	End Function
@@ -181,8 +181,8 @@ Public Class ShareNX
 			Dim imgStream As New IO.MemoryStream(imgClient.DownloadData(url))
 
 			img = System.Drawing.Image.FromStream(imgStream)
-		Catch Exception As Exception
-			ObmetoMsgBox(Exception)
+		Catch ex As Exception
+			ObmetoMsgBox(ex)
 			img = Nothing
 		End Try
 		Return img
