@@ -7,10 +7,6 @@ Imports Obmeto.CommonLib, System.Windows.Forms, System.Drawing, System.IO, Syste
 Partial Public Class frmMain2
     Inherits System.Windows.Forms.Form
 
-#Region " Declarations "
-
-#End Region ' Declarations 
-
 #Region " Main Events "
 
     ''' <summary>
