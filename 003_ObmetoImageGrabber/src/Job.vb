@@ -638,7 +638,6 @@ Public Class Job
     End Sub
 
     Private Sub GetLinksFromMegapix(tcSource As String)
-        Dim lcLinky As String
         Dim loLink As Match
         Dim loStatus As New MIG_Satus
         Dim lnTotalImages As Integer = 0

@@ -238,12 +238,10 @@ Public Class Main
                     Dim loPropJobName, loPropTag As System.Drawing.Imaging.PropertyItem
                     loPropJobName = Nothing : loPropTag = Nothing
 
-                    Dim aPropertiesList = loImg.PropertyItems.Select(Function(P) P).ToList()
-
                     Dim loImgF As New Obmeto.CommonLib.Drawing
                     ' Tag 270 is the EXIF ImageDescription; type 2 is ASCII. Len counts a
                     ' terminating null, so it is one more than the name length.
-                    Dim aPropertiesTitle = loImg.PropertyItems.Where(Function(P) P.Id = 270).Select(Function(P) P).ToList()
+                    Dim aPropertiesTitle = loImg.PropertyItems.Where(Function(P) P.Id = 270).ToList()
                     If aPropertiesTitle.Count > 0 Then
                         ' Retrieving the 270 title
                         loPropJobName = loImg.GetPropertyItem(270)
@@ -256,7 +254,7 @@ Public Class Main
                     loImg.SetPropertyItem(loPropJobName)
 
                     ' Tag 37510 is the EXIF UserComment, written as ASCII with the job's tag.
-                    Dim aPropertiesTag = loImg.PropertyItems.Where(Function(P) P.Id = 37510).Select(Function(P) P).ToList()
+                    Dim aPropertiesTag = loImg.PropertyItems.Where(Function(P) P.Id = 37510).ToList()
                     If aPropertiesTag.Count > 0 Then
                         ' Retrieving the 37510 tag
                         loPropTag = loImg.GetPropertyItem(37510)

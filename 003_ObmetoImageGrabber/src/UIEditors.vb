@@ -34,19 +34,18 @@ Public Class UIEditor_Text
     Public Overrides Function EditValue(context As System.ComponentModel.ITypeDescriptorContext, provider As System.IServiceProvider, value As Object) As Object
         Dim vals() As String = Split(value, ";")
         Dim val As String = Nothing
-        Dim ret As String
-        ret = value
+        Dim ret As String = value
         For Each s As String In vals
             ' Blank entries are dropped and each kept entry gets its own line, so "a; ;b" shows as
             ' "a;" and "b;".
             If Trim(s) <> Nothing Then val += Trim(s) & ";" & vbNewLine
         Next
-        Using e As New frmTextEdit
-            e.TextEdit = val
-            If e.ShowDialog = DialogResult.OK Then
+        Using loEditor As New frmTextEdit
+            loEditor.TextEdit = val
+            If loEditor.ShowDialog = DialogResult.OK Then
                 ' Line breaks become spaces, so "a;" and "b;" on two lines come back as "a; b; ".
                 ' On cancel the original value is returned unchanged.
-                ret = e.TextEdit.Replace(vbNewLine, " ")
+                ret = loEditor.TextEdit.Replace(vbNewLine, " ")
             End If
         End Using
 
@@ -70,7 +69,6 @@ Public Class UIEditor_Dropdown
         lst.Items.Add("Teste 2")
         lst.Items.Add("Teste 3")
         edSvc.DropDownControl(lst)
-        Dim str As New List(Of String)
         Return lst.Text
     End Function
 End Class

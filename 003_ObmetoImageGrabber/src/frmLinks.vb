@@ -36,7 +36,6 @@ Public Class frmLinks
 							 ByVal toTitleList As List(Of String)) As List(Of String)
 		Dim lcLink As String
 		Dim lnCount As Integer
-		Dim lnUbound As Integer
 		Dim loLinks As List(Of String) = New List(Of String)
 
 		txtLinks.Text = My.Computer.Clipboard.GetText
