@@ -1,26 +1,19 @@
 Imports Obmeto.CommonLib
 Imports Obmeto.CommonLib.SharedClass
-Imports Obmeto.CommonLib.FTP
 
 Public Class frmMain
 
     '----------------------------------------
     '----                                ----
     '----            VARIABLES           ----
-    '----            VARIABLES           ----
     '----                                ----
     '----------------------------------------
 #Region " --- VARIABLES --- "
 
-    'Needed to update app
-
-    Private oFtp As New FTPclient
-    Private lcCurrentBoard As String = Nothing
-
     Private loCurrentApp As AppSettings
     Private loRemoteApp As AppSettings
 
-    Private lcRemoteFileInfo As String = My.Computer.FileSystem.SpecialDirectories.Temp & "\" & System.Guid.NewGuid.ToString.Replace("{", "").Replace("}", "")
+    Private lcRemoteFileInfo As String = My.Computer.FileSystem.SpecialDirectories.Temp & "\" & System.Guid.NewGuid.ToString
 
     Private lcRemoteFile As String
 
@@ -36,7 +29,6 @@ Public Class frmMain
 
     '----------------------------------------
     '----                                ----
-    '----             EVENTS             ----
     '----             EVENTS             ----
     '----                                ----
     '----------------------------------------
@@ -124,15 +116,14 @@ Public Class frmMain
     '----------------------------------------
     '----                                ----
     '----             METHODS            ----
-    '----             METHODS            ----
     '----                                ----
     '----------------------------------------
 #Region " --- METHODS --- "
 
     Private Sub SetTempLanguage()
 
-        Dim loL As New Language(0, "Temp")
-        With loL.Strings
+        Dim loLanguage As New Language(0, "Temp")
+        With loLanguage.Strings
 
             .Add("su_not_alone", "Software updater cannot run as a standalone application.")
             .Add("su_not_possible", "Is not possible to check for updates for {0} at this time.")
@@ -140,7 +131,7 @@ Public Class frmMain
 
         End With
 
-        SelectedLanguage = loL
+        SelectedLanguage = loLanguage
 
     End Sub
 
@@ -181,7 +172,6 @@ Public Class frmMain
 
     '----------------------------------------
     '----                                ----
-    '----           HTTP EVENTS          ----
     '----           HTTP EVENTS          ----
     '----                                ----
     '----------------------------------------
@@ -230,7 +220,7 @@ Public Class frmMain
 
             btnUpdate.Enabled = Not llGettingInfo
 
-            If Not loHttp.ErrorOcurred Is Nothing Then
+            If loHttp.ErrorOcurred IsNot Nothing Then
 
                 ObmetoMsgBox(loHttp.ErrorOcurred, GetStringValue("su_err"))
 
@@ -253,7 +243,7 @@ Public Class frmMain
 
         Else
 
-            rtf1.Text = String.Format(GetStringValue("su_down"), CStr(tnPercentage))
+            rtf1.Text = String.Format(GetStringValue("su_down"), tnPercentage)
             pgb.Value = tnPercentage
 
         End If

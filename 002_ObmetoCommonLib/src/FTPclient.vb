@@ -1,5 +1,0 @@
-Namespace FTP
-    ''' <summary>An FTP client; the updater only creates one.</summary>
-    Public Class FTPclient
-    End Class
-End Namespace
