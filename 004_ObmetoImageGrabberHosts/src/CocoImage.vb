@@ -19,7 +19,6 @@ Public Class CocoImage
 		                                   "(?<==)\d+", _
 		                                   RegexOptions.IgnoreCase)
 		
-		Dim lcLookstring As String = ""
 		
 		If loMatch.Success Then
 			

@@ -41,8 +41,6 @@ Public Class Imageshack
     Public Function GrabLink(ByVal tcLink As String, ByVal tnTimeout As Integer) As String
         Dim lcRet As String = Nothing
         Dim lcSource As String = Nothing
-        Dim lcError As String = Nothing
-        Dim lcImage As String = Nothing
 
 
         Try

@@ -51,8 +51,6 @@ Public Class ShareNX
 	''' <remarks></remarks>
 	Public Function GrabLink(ByVal tcLink As String, ByVal tnTimeout As Integer) As String
 		Dim lcReturn As String = Nothing
-		Dim lcImgExtension As String = Nothing
-		Dim llSuccess As Boolean = False
 		Dim lcImgChar As String
 		Dim lcImgString As String
 
