@@ -362,7 +362,6 @@ Public Class Job
         Dim loStatus As New MIG_Satus
         Dim lnCount As Integer = 0
         Dim loWatch As New Stopwatch
-        Dim llFirstLink As Boolean = False
         Dim lcTempLink As String = Nothing
         Dim lcLastLink As String = Nothing
         Dim lnCurrentThumb As Integer = 0
@@ -387,8 +386,6 @@ Public Class Job
             loImgs = Hosts.CopperminePhotoGallery2.GetSRC(tcSource)
             lcDomainCurrent = Hosts.CopperminePhotoGallery2.GetDomainCurrent(mcMainPage)
         ElseIf mcMainPage.ToLower.Contains("www.loc.gov/") Then
-            Dim lnMJCIndex As Integer = -1
-
             If loProp.DowanloadTIFF Then
                 loLinks = Regex.Matches(tcSource, "(?<=href="")[^""]*\.loc\.gov\/[^""]*\.tif(?="")", RegexOptions.IgnoreCase)
 
@@ -2036,7 +2033,6 @@ Public Class Job
     Private Sub SetWebPageIcon(tcImageUrl As String)
         Dim loRequest As WebRequest = WebRequest.Create(tcImageUrl)
         Dim loResponse As HttpWebResponse = CType(loRequest.GetResponse, HttpWebResponse)
-        Dim loLogo As Image = Nothing
 
         Using loStream As Stream = loResponse.GetResponseStream
             moWebIcon = Image.FromStream(loStream)
@@ -2047,7 +2043,7 @@ Public Class Job
 #Region " Screenshot "
     Private Sub loWebpage_ScreenshotLoaded(toImage As Bitmap, tcSource As String) Handles loWebpage.ScreenshotLoaded
         If Not toImage Is Nothing Then
-            moScreenshot = CType(toImage, Bitmap)
+            moScreenshot = toImage
 
             RaiseEvent ScreenshotLoaded(mcKey)
         Else

@@ -586,8 +586,6 @@ Imports System.Web
 
     ' A cancel wins over a completed transfer, and the file is reported as failed.
     If tbSuccess = True And llCanceled = False Then
-      Dim loFiling As New Filing
-
       Try
         mnStatus = PHOTO_STATUS.Downloaded
         mcStatusDescription = GetStringValue("down_fin_u")
