@@ -14,14 +14,14 @@ Public Class frmImage
         DefaultValue(True)> _
     Public Property AutoAeroChange() As Boolean = True
 
-    Private Sub FrmHyperGrahic_AeroEffectDisabled(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.AeroEffectDisabled
+    Private Sub frmImage_AeroEffectDisabled(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.AeroEffectDisabled
         ' In the designer, the background image is left alone.
         If Me.DesignMode = True Then Exit Sub
         If AutoAeroChange = False Then Exit Sub
         Me.BackgroundImage = RealBackGroundImage
     End Sub
 
-    Private Sub FrmHyperGrahic_AeroEffectEnabled(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.AeroEffectEnabled
+    Private Sub frmImage_AeroEffectEnabled(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.AeroEffectEnabled
         If Me.DesignMode = True Then Exit Sub
         If AutoAeroChange = False Then Exit Sub
         ResetAeroGlass()

@@ -8,9 +8,9 @@ Public Class frmStats
 
   Private loStatistics As Statistics
 
-  Public Sub New(ByVal toStatistcs As Statistics)
+  Public Sub New(ByVal toStatistics As Statistics)
     InitializeComponent()
-    loStatistics = toStatistcs
+    loStatistics = toStatistics
     Me.proGrd.SelectedObject = loStatistics
     ' The title carries the date of the last reset, for example "2024-01-31".
     Me.Text = String.Format(SharedClass.GetStringValue("stats_title"), Format(loStatistics.LastReset, "yyyy-MM-dd"))
