@@ -522,7 +522,7 @@ Saida:
 
                 Do
 
-                    Dim lnBuffer As Integer = 4095
+                    Dim lnBuffer As Integer = Me.Buffer
 
                     If Me.EndByte >= 0 Then
                         ' This caps the last read at EndByte. Example: StartByte 0, EndByte 10000,
